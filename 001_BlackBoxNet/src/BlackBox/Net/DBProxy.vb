@@ -1,0 +1,168 @@
+Imports System.Data.SqlServerCe
+
+Namespace BlackBox.Net
+
+''' <summary>
+''' Shared helpers that run SQL against a SQL Server Compact connection and return the result as a
+''' DataSet.
+''' </summary>
+Friend Class DBProxy
+    ''' <summary>
+    ''' Fill opens a closed connection and closes it again afterwards, but leaves an already open
+    ''' connection open. Only SqlCeException is wrapped: the new exception carries the command text
+    ''' and parameters, and the original is its InnerException. Other exceptions pass through
+    ''' unchanged.
+    ''' </summary>
+    Public Shared Function Execute(ByVal command As SqlCeCommand) As DataSet
+        Dim localDataSet As New DataSet
+        Dim cadap As New SqlCeDataAdapter(command)
+
+        Try
+            cadap.Fill(localDataSet)
+        Catch ex As SqlCeException
+            Dim msg As String = "\r\nFailure executing '" & command.CommandText & "' Parameters:\r\n"
+            Dim param As SqlCeParameter
+
+            For Each param In command.Parameters
+                msg += param.ParameterName & "=[" & param.Value & "]\r\n"
+            Next
+            Throw New Exception(msg, ex)
+        End Try
+
+        ' A query that matches nothing still returns a table, with zero rows.
+        Execute = localDataSet
+    End Function
+
+    Public Shared Function ExecuteSQL(ByVal sql As String, ByVal con As SqlCeConnection) As DataSet
+        Dim command As New SqlCeCommand(sql, con)
+        Dim dr As DataSet
+
+        dr = Execute(command)
+        Return dr
+    End Function
+
+    Public Shared Function pr_product_type_from_product_thickness(ByVal product_thickness_id As Integer, ByVal con As SqlCeConnection) As DataSet
+        Dim localSql As String = ""
+
+        ' The joins are inner joins, so a product thickness lacking a matching product, product
+        ' type or thickness row yields an empty table. Missing weights come back as 0, not DBNull.
+        localSql = localSql & "SELECT DISTINCT resistivity, " & vbCrLf
+        localSql = localSql & "    emissivity1, " & vbCrLf
+        localSql = localSql & "    emissivity2, " & vbCrLf
+        localSql = localSql & "    mm, " & vbCrLf
+        localSql = localSql & "    mm_for_weight_calculation, " & vbCrLf
+        localSql = localSql & "    flip_spectral_data, " & vbCrLf
+        localSql = localSql & "    side_1_coating_id, " & vbCrLf
+        localSql = localSql & "    side_2_coating_id, " & vbCrLf
+        localSql = localSql & "    product_code_first_pane, " & vbCrLf
+        localSql = localSql & "    product_code_other_panes, " & vbCrLf
+        localSql = localSql & "    pty.id as product_type_id, " & vbCrLf
+        localSql = localSql & "    process_id, " & vbCrLf
+        localSql = localSql & "    IsNull(pth.weight_25,0) as weight_25, " & vbCrLf
+        localSql = localSql & "    IsNull(pth.weight_10,0) as weight_10, " & vbCrLf
+        localSql = localSql & "    IsNull(pth.weight_07,0) as weight_07 " & vbCrLf
+        localSql = localSql & "FROM PRODUCT_TYPES pty " & vbCrLf
+        localSql = localSql & "JOIN PRODUCTS p " & vbCrLf
+        localSql = localSql & "ON p.product_type_id=pty.id " & vbCrLf
+        localSql = localSql & "JOIN PRODUCT_THICKNESSES pth " & vbCrLf
+        localSql = localSql & "ON pth.product_id=p.id " & vbCrLf
+        localSql = localSql & "JOIN THICKNESSES th " & vbCrLf
+        localSql = localSql & "ON th.id=pth.thickness_id " & vbCrLf
+        localSql = localSql & "WHERE pth.id = @product_thickness_id " & vbCrLf
+        ' The ID is written into the SQL text as a number rather than added as a SqlCeParameter.
+        ' The command therefore has no parameters, and a failure message lists none. The queries
+        ' below work the same way.
+        localSql = localSql.Replace("@product_thickness_id", product_thickness_id)
+        Dim command As New SqlCeCommand(localSql, con)
+        Dim dr As DataSet
+
+        dr = Execute(command)
+        Return dr
+    End Function
+
+    Public Shared Function pr_get_cross_transmission(ByVal product_thickness_id As Integer, ByVal con As SqlCeConnection) As DataSet
+        Dim sql As String = "SELECT * FROM [CROSS_TRANSMISSION] WHERE [id]=@id"
+        sql = sql.Replace("@id", product_thickness_id)
+
+        Dim command As New SqlCeCommand(sql, con)
+        Dim ds As DataSet
+
+        ds = Execute(command)
+        Return ds
+    End Function
+
+    Public Shared Function pr_get_cross_reflection_side_1(ByVal product_thickness_id As Integer, ByVal con As SqlCeConnection) As DataSet
+        Dim sql As String = "SELECT * FROM cross_reflection_side_1 WHERE id=@id"
+        sql = sql.Replace("@id", product_thickness_id)
+
+        Dim command As New SqlCeCommand(sql, con)
+        Dim ds As DataSet
+
+        ds = Execute(command)
+        Return ds
+    End Function
+
+    Public Shared Function pr_get_cross_reflection_side_2(ByVal product_thickness_id As Integer, ByVal con As SqlCeConnection) As DataSet
+        Dim sql As String = "SELECT * FROM cross_reflection_side_2 WHERE id=@id"
+        sql = sql.Replace("@id", product_thickness_id)
+
+        Dim command As New SqlCeCommand(sql, con)
+        Dim ds As DataSet
+
+        ds = Execute(command)
+        Return ds
+    End Function
+
+    Public Shared Function pr_get_gas(ByVal gas_id As Integer, ByVal con As SqlCeConnection) As DataSet
+        Dim sql As String = "SELECT * FROM GASSES WHERE id=@gas_id"
+        sql = sql.Replace("@gas_id", gas_id)
+
+        Dim command As New SqlCeCommand(sql, con)
+        Dim ds As DataSet
+
+        ds = Execute(command)
+        Return ds
+    End Function
+
+    Public Shared Function bp_product_thickness_read(ByVal product_thickness_id As Integer, ByVal con As SqlCeConnection) As DataSet
+        Dim localSql As String = ""
+
+        ' SELECT * over joined tables returns several columns named id. Fill renames the later
+        ' ones (id1, id2, and so on), so read columns by the names that result.
+        localSql = localSql & "SELECT *" & vbCrLf
+        localSql = localSql & "FROM product_thicknesses pth" & vbCrLf
+        localSql = localSql & "JOIN products p on p.id=pth.product_id" & vbCrLf
+        localSql = localSql & "JOIN product_types pt on pt.id=p.product_type_id" & vbCrLf
+        localSql = localSql & "JOIN processes pr on pr.id=p.process_id" & vbCrLf
+        localSql = localSql & "WHERE pth.id=@product_thickness_id" & vbCrLf
+
+
+        localSql = localSql.Replace("@product_thickness_id", product_thickness_id)
+        Dim command As New SqlCeCommand(localSql, con)
+        Dim dr As DataSet
+
+        dr = Execute(command)
+        Return dr
+    End Function
+
+    ''' <summary>
+    ''' Returns the "code" of the first row matching both value_id and characteristic_id, or empty
+    ''' text when no row matches.
+    ''' </summary>
+    Public Shared Function Decode(ByVal value_id As Integer, ByVal characteristic_id As Integer, ByVal con As SqlCeConnection) As String
+        Dim sql As String = "SELECT * FROM [VALUES] WHERE id=@value_id and characteristic_id = @characteristic_id"
+        sql = sql.Replace("@value_id", value_id)
+        sql = sql.Replace("@characteristic_id", characteristic_id)
+
+        Dim command As New SqlCeCommand(sql, con)
+        Dim ds As DataSet
+
+        ds = Execute(command)
+        If ds.Tables(0).Rows.Count > 0 Then
+            Decode = ds.Tables(0).Rows(0).Item("code")
+        Else
+            Decode = ""
+        End If
+    End Function
+End Class
+End Namespace
