@@ -34,7 +34,7 @@ Public Class CCEMarkingImport
         For Each item In ToCollection(signature)
             ' A cavity with value "0" is the only rule checked; the first such item stops the
             ' scan.
-            If item.key = "ca" And item.Value = "0" Then
+            If (item.key = "ga" Or item.key = "se") And item.Value = "0" Then
                 valid = False
                 error_message = "Cavity thickness 0"
                 Exit For
@@ -280,7 +280,7 @@ err_handler:
         If laminate Then
             nonOptical.ResistanceToFire = "NPD"
         Else
-            sql_698 = sql_698.Substring(0, sql_698.Length - 8)
+            sql_698 = sql_698.Substring(0, sql_698.Length - 7)
             cmd_698.CommandText = sql_698
             cmd_698.Connection = m_con
             ds = BlackBox.Net.DBProxy.Execute(cmd_698)
