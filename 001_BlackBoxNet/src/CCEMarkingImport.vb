@@ -236,6 +236,7 @@ err_handler:
                         ' laminate, so the pane columns below use that one thickness instead
                         ' of the laminate's own id.
                         item.id = types.ProductThicknessID
+                        LoadNonOpticalDataProductThickness(CShort(item.id), error_message, m_con)
                     Else
                         LoadNonOpticalDataProductThickness(CShort(item.id), error_message, m_con)
                         types = m_non_optical_data("pt" & CShort(item.id))
@@ -494,16 +495,8 @@ err_handler:
         Dim cmd As New SqlCeCommand
         Dim result_code As Integer
 
-        With cmd
-            .CommandText = "pr_get_spectral_data_coatings"
-            .CommandType = CommandType.StoredProcedure
-            .Connection = con
-            .Parameters.AddWithValue("coating_id", coating_id)
-        End With
-
-
         Dim ds As DataSet
-        ds = BlackBox.Net.DBProxy.Execute(cmd)
+        ds = BlackBox.Net.DBProxy.pr_get_spectral_data_coatings(coating_id, con)
 
         If ds.Tables(0).Rows.Count > 0 Then
 
@@ -625,16 +618,8 @@ err_handler:
         Dim cmd As New SqlCeCommand
         Dim result_code As Integer
 
-        With cmd
-            .CommandText = "pr_get_spectral_data_interlayer"
-            .CommandType = CommandType.StoredProcedure
-            .Connection = m_con
-            .Parameters.AddWithValue("interlayer_id", interlayer_id)
-        End With
-
-
         Dim ds As DataSet
-        ds = BlackBox.Net.DBProxy.Execute(cmd)
+        ds = BlackBox.Net.DBProxy.pr_get_spectral_data_interlayer(interlayer_id, con)
 
         If ds.Tables(0).Rows.Count > 0 Then
 
@@ -764,6 +749,7 @@ err_handler:
             .TemperatureChangeDifferentialResistanceInnerValueDecode = BlackBox.Net.DBProxy.Decode(.TemperatureChangeDifferentialResistanceInnerValueID, 11, con)
 
             .LoadResistance = ds.Tables(0).Rows(0).Item("load_resistance")
+            .ProductThickness = BlackBox.Net.DBProxy.pr_product_type_from_product_thickness(product_thickness_id, con).Tables(0).Rows(0).Item("mm")
         End With
 
         If m_non_optical_data Is Nothing Then m_non_optical_data = New Collection
@@ -845,12 +831,12 @@ err_handler:
         ' Parameters are later set by name, so each command must already define
         ' "@pane_N_thickness" and "@interlayer_N_thickness" for every pane and interlayer
         ' used.
-        Dim cmdBurglar As SqlCeCommand = General.SetUpCMD("pr_lookup_laminate_burglar_resistance", con)
-        Dim cmdBullet As SqlCeCommand = General.SetUpCMD("pr_lookup_laminate_bullet_resistance", con)
-        Dim cmdPendulumBodyImpactResistance As SqlCeCommand = General.SetUpCMD("pr_lookup_laminate_pendulum_body_impact_resistance", con)
-        Dim cmdSoundInsulation As SqlCeCommand = General.SetUpCMD("pr_lookup_laminate_sound_insulation", con)
-        Dim cmdSoundInsulationProductThickness As SqlCeCommand = General.SetUpCMD("pr_lookup_sound_laminate_matching_thickness", con)
-        Dim cmdIsPhonic As SqlCeCommand = General.SetUpCMD("pr_lookup_interlayer_is_phonic", con)
+        Dim cmdBurglar As SqlCeCommand = BlackBox.Net.DBProxy.pr_lookup_laminate_burglar_resistance(con)
+        Dim cmdBullet As SqlCeCommand = BlackBox.Net.DBProxy.pr_lookup_laminate_bullet_resistance(con)
+        Dim cmdPendulumBodyImpactResistance As SqlCeCommand = BlackBox.Net.DBProxy.pr_lookup_laminate_pendulum_body_impact_resistance(con)
+        Dim cmdSoundInsulation As SqlCeCommand = BlackBox.Net.DBProxy.pr_lookup_laminate_sound_insulation(con)
+        Dim cmdSoundInsulationProductThickness As SqlCeCommand = BlackBox.Net.DBProxy.pr_lookup_sound_laminate_matching_thickness(con)
+        Dim cmdIsPhonic As SqlCeCommand = BlackBox.Net.DBProxy.pr_lookup_interlayer_is_phonic(con)
 
         Dim da As SqlCeDataAdapter
         Dim ds As DataSet
@@ -923,7 +909,7 @@ err_handler:
         ds = New DataSet
         da.Fill(ds)
         If ds.Tables(0).Rows.Count > 0 Then
-            nonOptical.BulletResistanceValueDecode = ds.Tables(0).Rows(0)("burglar_resistance")
+            nonOptical.BulletResistanceValueDecode = ds.Tables(0).Rows(0)("bullet_resistance")
         Else
             nonOptical.BulletResistanceValueDecode = "NPD"
         End If

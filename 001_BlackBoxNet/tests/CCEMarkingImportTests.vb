@@ -122,4 +122,43 @@ Public Class CCEMarkingImportTests
         Assert.Equal("200+40", n.TemperatureChangeDifferentialResistanceValueDecode)
         Assert.Equal("NPD", n.LoadResistance)
     End Sub
+
+    <Fact>
+    Public Sub CalculatesUnitWithLaminatedPane()
+        Dim error_message As String = ""
+        Dim igu As CIGU = Optical("pt1,cs1,ga2,ca16,(pt1,cs1,in1,it0.76,pt1,cs1),cs1", error_message)
+        Assert.Equal("", error_message)
+        Assert.Equal("pt1,ga2,ca16,(pt1,in1,it0.76,pt1)", igu.signature)
+        Assert.InRange(igu.LT, 1, Optical("pt1,cs1,ga2,ca16,pt1,cs1").LT - 1)
+
+        Assert.Null(Optical("pt1,cs1,ga2,ca16,(pt99,cs1,in1,it0.76,pt1,cs1),cs1", error_message))
+        Assert.NotEqual("", error_message)
+    End Sub
+
+    <Theory>
+    <InlineData(1, "37 (-1;-5)")>
+    <InlineData(2, "40 (-2;-6)")>
+    Public Sub NonOpticalFromTheLaminateLookups(ByVal interlayer As Integer, ByVal sound As String)
+        Dim error_message As String = ""
+        Dim n As CNonOptical = NonOptical("pt1,cs1,ga2,ca16,(pt1,cs1,in" & interlayer & ",it0.76,pt1,cs1),cs1", error_message)
+        Assert.Equal("", error_message)
+        Assert.Equal("P2A", n.BurglarResistanceValueDecode)
+        Assert.Equal("BR1-S", n.BulletResistanceValueDecode)
+        Assert.Equal("NPD+1B1", n.PendulumBodyImpactResistanceValueDecode)
+        ' The phonic interlayer picks the phonic laminate for the unit's sound insulation.
+        Assert.Equal(sound, n.SoundInsulation)
+        Assert.Equal("NPD", n.ResistanceToFire)
+        Assert.Equal("4+8.8", n.LoadResistance)
+    End Sub
+
+    <Fact>
+    Public Sub NonOpticalOfUnmatchedLaminateIsNPD()
+        Dim error_message As String = ""
+        Dim n As CNonOptical = NonOptical("pt1,cs1,ga2,ca16,(pt2,cs1,in1,it0.38,pt2,cs1),cs1", error_message)
+        Assert.Equal("", error_message)
+        Assert.Equal("NPD", n.BurglarResistanceValueDecode)
+        Assert.Equal("NPD", n.BulletResistanceValueDecode)
+        Assert.Equal("NPD+NPD", n.PendulumBodyImpactResistanceValueDecode)
+        Assert.Equal("NPD", n.SoundInsulation)
+    End Sub
 End Class

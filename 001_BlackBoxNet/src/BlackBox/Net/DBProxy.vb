@@ -164,5 +164,80 @@ Friend Class DBProxy
             Decode = ""
         End If
     End Function
+
+    Public Shared Function pr_get_spectral_data_interlayer(ByVal interlayer_id As Integer, ByVal con As SqlCeConnection) As DataSet
+        Dim sql As String = "SELECT wavelength_nm, internal_transmittance FROM SPECTRAL_DATA_INTERLAYERS WHERE interlayer_id=@interlayer_id"
+
+        Dim command As New SqlCeCommand(sql, con)
+        command.Parameters.AddWithValue("@interlayer_id", interlayer_id)
+        Dim ds As DataSet
+
+        ds = Execute(command)
+        Return ds
+    End Function
+
+    Public Shared Function pr_get_spectral_data_coatings(ByVal coating_id As Integer, ByVal con As SqlCeConnection) As DataSet
+        Dim sql As String = "SELECT wavelength_nm, transmission, reflection_side_1, reflection_side_2 FROM SPECTRAL_DATA_COATINGS WHERE coating_id=@coating_id"
+
+        Dim command As New SqlCeCommand(sql, con)
+        command.Parameters.AddWithValue("@coating_id", coating_id)
+        Dim ds As DataSet
+
+        ds = Execute(command)
+        Return ds
+    End Function
+
+    ''' <summary>
+    ''' The laminate lookups below return commands that already hold their parameters, so callers
+    ''' set them by name. A third pane or second interlayer left unset matches thickness 0.
+    ''' </summary>
+    Private Shared Function LaminateLayersLookup(ByVal sql As String, ByVal con As SqlCeConnection) As SqlCeCommand
+        Dim command As New SqlCeCommand(sql & " WHERE pane_1_thickness=@pane_1_thickness AND pane_2_thickness=@pane_2_thickness AND pane_3_thickness=@pane_3_thickness" & _
+            " AND interlayer_1_thickness=@interlayer_1_thickness AND interlayer_2_thickness=@interlayer_2_thickness", con)
+        Dim name As String
+        For Each name In New String() {"@pane_1_thickness", "@pane_2_thickness", "@pane_3_thickness", "@interlayer_1_thickness", "@interlayer_2_thickness"}
+            command.Parameters.AddWithValue(name, 0)
+        Next
+        Return command
+    End Function
+
+    Public Shared Function pr_lookup_laminate_burglar_resistance(ByVal con As SqlCeConnection) As SqlCeCommand
+        Return LaminateLayersLookup("SELECT burglar_resistance FROM LOOKUP_LAMINATE_BURGLAR_RESISTANCE", con)
+    End Function
+
+    Public Shared Function pr_lookup_laminate_bullet_resistance(ByVal con As SqlCeConnection) As SqlCeCommand
+        Return LaminateLayersLookup("SELECT bullet_resistance FROM LOOKUP_LAMINATE_BULLET_RESISTANCE", con)
+    End Function
+
+    Public Shared Function pr_lookup_laminate_pendulum_body_impact_resistance(ByVal con As SqlCeConnection) As SqlCeCommand
+        Dim command As New SqlCeCommand("SELECT pendulum_body_impact_resistance FROM LOOKUP_LAMINATE_PENDULUM_BODY_IMPACT_RESISTANCE" & _
+            " WHERE interlayer_thickness=ROUND(@interlayer_thickness, 2) AND total_nominal_thickness=@total_nominal_thickness", con)
+        command.Parameters.AddWithValue("@interlayer_thickness", 0)
+        command.Parameters.AddWithValue("@total_nominal_thickness", 0)
+        Return command
+    End Function
+
+    Public Shared Function pr_lookup_laminate_sound_insulation(ByVal con As SqlCeConnection) As SqlCeCommand
+        Dim command As New SqlCeCommand("SELECT sound_insulation FROM LOOKUP_LAMINATE_SOUND_INSULATION WHERE nominal_thickness=@nominal_thickness", con)
+        command.Parameters.AddWithValue("@nominal_thickness", 0)
+        Return command
+    End Function
+
+    Public Shared Function pr_lookup_sound_laminate_matching_thickness(ByVal con As SqlCeConnection) As SqlCeCommand
+        Dim command As New SqlCeCommand("SELECT product_thickness_id FROM LOOKUP_SOUND_LAMINATE_MATCHING_THICKNESS WHERE nominal_thickness=@nominal_thickness AND is_phonic=@is_phonic", con)
+        command.Parameters.AddWithValue("@nominal_thickness", 0)
+        command.Parameters.AddWithValue("@is_phonic", False)
+        Return command
+    End Function
+
+    ''' <summary>
+    ''' The interlayer's is_phonic comes back in @RETURN_VALUE.
+    ''' </summary>
+    Public Shared Function pr_lookup_interlayer_is_phonic(ByVal con As SqlCeConnection) As SqlCeCommand
+        Dim command As New SqlCeCommand("SELECT is_phonic FROM INTERLAYERS WHERE id=@interlayer_id", con)
+        command.Parameters.AddWithValue("@interlayer_id", 0)
+        command.Parameters.AddWithValue("@RETURN_VALUE", 0).Direction = ParameterDirection.ReturnValue
+        Return command
+    End Function
 End Class
 End Namespace
