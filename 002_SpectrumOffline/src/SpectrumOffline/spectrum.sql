@@ -44,13 +44,13 @@ CREATE TABLE PRODUCT_THICKNESSES (id INT PRIMARY KEY, product_id INT, thickness_
     temperature_change_differential_resistance_value_id INT, temperature_change_differential_resistance_inner_value_id INT,
     load_resistance NVARCHAR(20));
 INSERT INTO PRODUCT_THICKNESSES VALUES
-    (1, 1, 1, 1.0, 0.837, 0.837, 0, NULL, NULL, 10, 10, 10, 1, 2, 3, 4, 5, 6, 8, NULL, '4'),
-    (2, 1, 2, 1.0, 0.837, 0.837, 0, NULL, NULL, 15, 15, 15, 1, 2, 3, 4, 5, 6, 8, NULL, '6'),
-    (3, 2, 1, 1.0, 0.837, 0.04, 0, NULL, 1, 10, 10, 10, 1, 2, 3, 4, 5, 6, 8, NULL, '4'),
-    (4, 3, 2, 1.0, 0.30, 0.837, 0, 2, NULL, 15, 15, 15, 1, 2, 3, 4, 5, 7, 9, 9, 'NPD'),
-    (5, 4, 3, 1.1, 0.837, 0.837, 0, NULL, NULL, 22, 22, 22, 1, 2, 3, 4, 5, 7, 8, NULL, '8.8'),
-    (6, 4, 4, 1.1, 0.837, 0.837, 0, NULL, NULL, 31, 31, 31, 1, 2, 3, 4, 5, 7, 8, NULL, '12.4'),
-    (7, 5, 3, 1.1, 0.837, 0.837, 0, NULL, NULL, 22, 22, 22, 1, 2, 3, 4, 5, 7, 8, NULL, '8.8');
+    (1, 1, 1, 1.0, 0.837, 0.837, 0, NULL, NULL, 4, NULL, NULL, 1, 2, 3, 4, 5, 6, 8, NULL, '4'),
+    (2, 1, 2, 1.0, 0.837, 0.837, 0, NULL, NULL, 6, NULL, NULL, 1, 2, 3, 4, 5, 6, 8, NULL, '6'),
+    (3, 2, 1, 1.0, 0.837, 0.04, 0, NULL, 1, 4, NULL, NULL, 1, 2, 3, 4, 5, 6, 8, NULL, '4'),
+    (4, 3, 2, 1.0, 0.30, 0.837, 0, 2, NULL, 6, NULL, NULL, 1, 2, 3, 4, 5, 7, 9, 9, 'NPD'),
+    (5, 4, 3, 1.1, 0.837, 0.837, 0, NULL, NULL, 8, 0.76, NULL, 1, 2, 3, 4, 5, 7, 8, NULL, '8.8'),
+    (6, 4, 4, 1.1, 0.837, 0.837, 0, NULL, NULL, 12, 0.38, NULL, 1, 2, 3, 4, 5, 7, 8, NULL, '12.4'),
+    (7, 5, 3, 1.1, 0.837, 0.837, 0, NULL, NULL, 8, 0.76, NULL, 1, 2, 3, 4, 5, 7, 8, NULL, '8.8');
 CREATE TABLE PRODUCT_THICKNESS_COUNTRY_LINKS (product_thickness_id INT, country_id INT);
 INSERT INTO PRODUCT_THICKNESS_COUNTRY_LINKS VALUES (1, 1), (2, 1), (3, 1), (4, 1), (5, 1);
 
