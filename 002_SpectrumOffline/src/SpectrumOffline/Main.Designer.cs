@@ -90,6 +90,11 @@ namespace SpectrumOffline
             this.container = new System.Windows.Forms.Panel();
             this.outer = new System.Windows.Forms.Panel();
             this.warning = new System.Windows.Forms.Label();
+            this.comment = new System.Windows.Forms.Label();
+            this.btn_noise_control = new System.Windows.Forms.Button();
+            this.btn_saved_signatures = new System.Windows.Forms.Button();
+            this.btn_save = new System.Windows.Forms.Button();
+            this.btn_comment = new System.Windows.Forms.Button();
             this.outer.SuspendLayout();
             this.SuspendLayout();
             // 
@@ -562,11 +567,63 @@ namespace SpectrumOffline
             this.warning.TabIndex = 60;
             this.warning.ForeColor = System.Drawing.Color.Red;
             // 
+            // comment
+            // 
+            this.comment.Location = new System.Drawing.Point(12, 546);
+            this.comment.Name = "comment";
+            this.comment.Size = new System.Drawing.Size(836, 13);
+            this.comment.TabIndex = 61;
+            // 
+            // btn_noise_control
+            // 
+            this.btn_noise_control.Location = new System.Drawing.Point(12, 570);
+            this.btn_noise_control.Name = "btn_noise_control";
+            this.btn_noise_control.Size = new System.Drawing.Size(100, 23);
+            this.btn_noise_control.TabIndex = 62;
+            this.btn_noise_control.Text = "Noise control";
+            this.btn_noise_control.UseVisualStyleBackColor = true;
+            this.btn_noise_control.Click += new System.EventHandler(this.btn_noise_control_Click);
+            // 
+            // btn_saved_signatures
+            // 
+            this.btn_saved_signatures.Location = new System.Drawing.Point(122, 570);
+            this.btn_saved_signatures.Name = "btn_saved_signatures";
+            this.btn_saved_signatures.Size = new System.Drawing.Size(100, 23);
+            this.btn_saved_signatures.TabIndex = 63;
+            this.btn_saved_signatures.Text = "Saved units";
+            this.btn_saved_signatures.UseVisualStyleBackColor = true;
+            this.btn_saved_signatures.Click += new System.EventHandler(this.btn_saved_signatures_Click);
+            // 
+            // btn_save
+            // 
+            this.btn_save.Location = new System.Drawing.Point(232, 570);
+            this.btn_save.Name = "btn_save";
+            this.btn_save.Size = new System.Drawing.Size(100, 23);
+            this.btn_save.TabIndex = 64;
+            this.btn_save.Text = "Save unit";
+            this.btn_save.UseVisualStyleBackColor = true;
+            this.btn_save.Click += new System.EventHandler(this.btn_save_Click);
+            // 
+            // btn_comment
+            // 
+            this.btn_comment.Location = new System.Drawing.Point(342, 570);
+            this.btn_comment.Name = "btn_comment";
+            this.btn_comment.Size = new System.Drawing.Size(100, 23);
+            this.btn_comment.TabIndex = 65;
+            this.btn_comment.Text = "Comment";
+            this.btn_comment.UseVisualStyleBackColor = true;
+            this.btn_comment.Click += new System.EventHandler(this.btn_comment_Click);
+            // 
             // Main
             // 
             this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 13F);
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
-            this.ClientSize = new System.Drawing.Size(860, 550);
+            this.ClientSize = new System.Drawing.Size(860, 605);
+            this.Controls.Add(this.btn_comment);
+            this.Controls.Add(this.btn_save);
+            this.Controls.Add(this.btn_saved_signatures);
+            this.Controls.Add(this.btn_noise_control);
+            this.Controls.Add(this.comment);
             this.Controls.Add(this.warning);
             this.Controls.Add(this.outer);
             this.Controls.Add(this.weight);
@@ -692,5 +749,10 @@ namespace SpectrumOffline
         private System.Windows.Forms.Panel container;
         private System.Windows.Forms.Panel outer;
         private System.Windows.Forms.Label warning;
+        private System.Windows.Forms.Label comment;
+        private System.Windows.Forms.Button btn_noise_control;
+        private System.Windows.Forms.Button btn_saved_signatures;
+        private System.Windows.Forms.Button btn_save;
+        private System.Windows.Forms.Button btn_comment;
     }
 }

@@ -68,5 +68,35 @@ namespace SpectrumOffline
             bot_right.Text = values.bot_right;
             warning.Text = Program.DrawLargeImage(container, outer);
         }
+
+        private void btn_noise_control_Click(object sender, EventArgs e)
+        {
+            // Select puts the chosen unit into the settings.
+            NoiseControl noise_control = new NoiseControl();
+            noise_control.ShowDialog(this);
+            ShowUnit();
+        }
+
+        private void btn_saved_signatures_Click(object sender, EventArgs e)
+        {
+            SavedSignatures saved_signatures = new SavedSignatures();
+            saved_signatures.ShowDialog(this);
+            if (saved_signatures.OK)
+                ShowUnit();
+        }
+
+        private void btn_save_Click(object sender, EventArgs e)
+        {
+            if (!DBProxyCe.bp_saved_signatures_create(Settings.Default.signature, Settings.Default.signature_id))
+                MessageBox.Show(this, "The unit could not be saved.", "Error");
+        }
+
+        private void btn_comment_Click(object sender, EventArgs e)
+        {
+            InputBox input_box = new InputBox();
+            input_box.ShowDialog(this);
+            if (input_box.OK)
+                comment.Text = input_box.Text;
+        }
     }
 }
