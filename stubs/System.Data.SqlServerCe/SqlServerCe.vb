@@ -120,8 +120,6 @@ Namespace System.Data.SqlServerCe
     End Class
 
     Public Class SqlCeCommand
-        Implements IDisposable
-
         Public Property CommandText() As String
         Public Property CommandType() As CommandType = CommandType.Text
         Public Property Connection() As SqlCeConnection
@@ -185,9 +183,6 @@ Namespace System.Data.SqlServerCe
             Next
             Return String.Concat(parts)
         End Function
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-        End Sub
     End Class
 
     Public Class SqlCeDataAdapter
