@@ -349,7 +349,7 @@ err_handler:
                         If LoadSpectralDataProductThickness(CShort(item.id), error_message, con) Then
                             product_thickness = m_spectral_data("pt" & item.id)
 
-                            If product_thickness.Side1CoatingId = 0 And product_thickness.Side1CoatingId = 0 Then
+                            If product_thickness.Side1CoatingId = 0 And product_thickness.Side2CoatingId = 0 Then
 
                                 laminate.AddGlass(CShort(item.id), product_thickness.Thickness, product_thickness.Transmission, product_thickness.Side1CoatingId, product_thickness.Side2CoatingId)
                             Else

@@ -133,6 +133,11 @@ Public Class CCEMarkingImportTests
 
         Assert.Null(Optical("pt1,cs1,ga2,ca16,(pt99,cs1,in1,it0.76,pt1,cs1),cs1", error_message))
         Assert.NotEqual("", error_message)
+
+        ' A pane coated on side 2 is refused in a laminate as one coated on side 1 is.
+        error_message = ""
+        Assert.Null(Optical("pt2,cs1,ga2,ca16,(pt1,cs1,in1,it0.76,pt3,cs1),cs1", error_message))
+        Assert.Contains("Laminate uses coated glasses", error_message)
     End Sub
 
     <Theory>
