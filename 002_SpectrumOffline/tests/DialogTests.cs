@@ -54,6 +54,7 @@ public class DialogTests
             Click(dialog, "Select");
         });
         Click(main, "btn_noise_control");
+        Assert.True(main.Enabled);
 
         Assert.Equal(2, found.Length);
         Assert.Equal("26|Clear float, Annealed, 4mm\r\n16 mm Argon\r\nClear float, Annealed, 6mm|pt1,cs1,ga2,ca16,pt2,cs1", found[0]);
@@ -115,6 +116,7 @@ public class DialogTests
         });
         Click(main, "btn_comment");
         Assert.Equal("Front door", MainTests.Shown(main, "comment"));
+        Assert.True(main.Enabled);
 
         WhenOpen<InputBox>(dialog =>
         {
@@ -123,6 +125,7 @@ public class DialogTests
         });
         Click(main, "btn_comment");
         Assert.Equal("Front door", MainTests.Shown(main, "comment"));
+        Assert.True(main.Enabled);
         main.Close();
     }
 }

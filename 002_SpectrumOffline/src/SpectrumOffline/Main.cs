@@ -74,6 +74,7 @@ namespace SpectrumOffline
             // Select puts the chosen unit into the settings.
             NoiseControl noise_control = new NoiseControl();
             noise_control.ShowDialog(this);
+            Enabled = true;
             ShowUnit();
         }
 
@@ -95,6 +96,7 @@ namespace SpectrumOffline
         {
             InputBox input_box = new InputBox();
             input_box.ShowDialog(this);
+            Enabled = true;
             if (input_box.OK)
                 comment.Text = input_box.Text;
         }
