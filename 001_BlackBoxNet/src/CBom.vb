@@ -137,6 +137,7 @@ Friend Class CBom
 			On Error GoTo NotLaminate
 			
 			signature = ""
+			If TopLevel Then m_error_message = ""
 			
 			If m_product_thickness_id Then
                 signature = "pt" & CStr(m_product_thickness_id) & _

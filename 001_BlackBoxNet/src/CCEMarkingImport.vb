@@ -163,10 +163,12 @@ Public Class CCEMarkingImport
             Err.Raise(-1, "IGU.Validate", igu.ErrorMessage)
         End If
 
+        m_con.Close()
         Exit Function
 
 err_handler:
         error_message = Err.Source & ": " & Err.Description
+        m_con.Close()
         Exit Function
         Resume
 
@@ -321,10 +323,12 @@ err_handler:
 
         CalculateNonOptical = nonOptical
 
+        m_con.Close()
         Exit Function
 
 err_handler:
         error_message = Err.Source & ": " & Err.Description
+        m_con.Close()
         Exit Function
         Resume
 
@@ -398,7 +402,7 @@ err_handler:
             If laminate.Coating2 > 0 Then
                 If LoadSpectralDataCoating(laminate.Coating2, error_message, con) Then
                     coating = m_spectral_data("co" & laminate.Coating2)
-                    laminate.AddCoating2(laminate.Coating1, coating.Emissivity2, coating.Transmission, coating.ReflectionSide1, coating.ReflectionSide2)
+                    laminate.AddCoating2(laminate.Coating2, coating.Emissivity2, coating.Transmission, coating.ReflectionSide1, coating.ReflectionSide2)
                     coating = Nothing
                 Else
                     Err.Raise(-1, "Loading Coating 2", error_message)

@@ -270,7 +270,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
             Validate = False
             m_error_message = "WRONG NUMBER GLAZINGS/INTERLAYERS: " & m_num_glazings & " glazings and " _
              & m_num_interlayers & " interlayers"
-        ElseIf m_num_glazings >= MAX_GLAZINGS Then
+        ElseIf m_num_glazings > MAX_GLAZINGS Then
             m_error_message = "TOO MANY GLAZINGS: " & CStr(m_num_glazings) & " glazings"
         ElseIf m_num_interlayers > MAX_GLAZINGS - 1 Then
             m_error_message = "TOO MANY INTERLAYERS: " & CStr(m_num_interlayers) & " interlayers"

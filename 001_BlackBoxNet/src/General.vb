@@ -12,12 +12,13 @@ Module General
         Dim dim_slab_number As Integer = 1
         ptr = 1
         Do While ptr < field_number And (dim_slab_number > 0)
-            dim_slab_number = InStr(dim_slab_number, row, "|") + 1
+            dim_slab_number = InStr(dim_slab_number, row, "|")
+            If dim_slab_number > 0 Then dim_slab_number += 1
             ptr = ptr + 1
         Loop
-        ' A field starting at or past the last character is not read, so the function returns
-        ' Nothing.
-        If dim_slab_number < Len(row) Then
+        ' A field past the last pipe, or starting at or past the last character, is not read, so
+        ' the function returns Nothing.
+        If dim_slab_number > 0 And dim_slab_number < Len(row) Then
             SplitAlcibRow = Mid(row, dim_slab_number, InStr(dim_slab_number, row, "|") - dim_slab_number)
         End If
     End Function
@@ -160,7 +161,7 @@ Module General
     ''' An empty OriginalValue takes NewValue, and a non-numeric NewValue leaves OriginalValue
     ''' unchanged. Values are compared as Single.
     ''' </summary>
-    Function Minimum(ByRef OriginalValue, ByRef NewValue) As Single
+    Function Minimum(ByRef OriginalValue, ByRef NewValue) As String
         If IsNumeric(NewValue) And OriginalValue = "" Then
             Minimum = NewValue
         ElseIf (IsNumeric(OriginalValue) And IsNumeric(NewValue)) Then
@@ -189,7 +190,9 @@ notfound:
 
     Function InDebug() As Boolean
         On Error GoTo notdebug
-        Debug.Assert(False)
+#If DEBUG Then
+        Err.Raise(-1)
+#End If
         Return False
 
 notdebug:

@@ -9,7 +9,7 @@ Module Module2
     Private Const sigma As Double = 0.0000000567
     Private Const a0 As Double = 0.035
     Private Const n0 As Double = 0.38
-    Private Const a45 As Double = 0.16
+    Private Const a45 As Double = 0.1
     Private Const n45 As Double = 0.31
     Private Const a90 As Double = 0.16
     Private Const n90 As Double = 0.28
@@ -176,7 +176,7 @@ Module Module2
         ' This is the Grashof number, with d converted from mm to m and the temperature in kelvin.
         c = 9.81 * ((d * 0.001) ^ 3) * diffT * (rho ^ 2) / ((meanT + 273) * (mu ^ 2))
         ' Coefficients are interpolated linearly between 0, 45 and 90 degrees; 45 falls into the
-        ' first case. For 22.5 degrees, a = 0.0975 and e = 0.345. Other angles give f = 1, which
+        ' first case. For 22.5 degrees, a = 0.0675 and e = 0.345. Other angles give f = 1, which
         ' is pure conduction.
         Select Case angle
             Case 0 To 45

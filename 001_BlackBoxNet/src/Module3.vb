@@ -217,7 +217,7 @@ Private Function tr(ByRef i As Int16, ByRef j As Int16) As Single
     End If
     Dim retval As Single = Tm(i, j)
     If retval < 0 Then
-        retval = tr(i, j - 1) * Tm(j, j) / (1 - rb(i, j - 1) * rfm(j, j))
+        retval = tr(i, j - 1) * Tm(j, j) / (1 - rb(j - 1, i) * rfm(j, j))
         Tm(i, j) = retval
     End If
     tr = retval

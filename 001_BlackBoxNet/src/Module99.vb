@@ -16,7 +16,7 @@ Module Module99
         GlassThick(0) = 0
         LamThick(0) = 0
         For lam = 1 To num_glasses
-            LamThick(0) = LamThick(0) + LamThick(lam)
+            If lam <= num_interlayers Then LamThick(0) = LamThick(0) + LamThick(lam)
             GlassThick(0) = GlassThick(0) + GlassThick(lam)
         Next
         ' also calc the resistivity factor

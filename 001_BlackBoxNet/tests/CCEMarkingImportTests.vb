@@ -165,5 +165,10 @@ Public Class CCEMarkingImportTests
         Assert.Equal("NPD", n.BulletResistanceValueDecode)
         Assert.Equal("NPD+NPD", n.PendulumBodyImpactResistanceValueDecode)
         Assert.Equal("NPD", n.SoundInsulation)
+
+        ' A laminate pane with no temperature change resistance leaves the other pane's value.
+        n = NonOptical("pt1,cs1,ga2,ca16,(pt8,cs1,in1,it0.76,pt1,cs1),cs1", error_message)
+        Assert.Equal("", error_message)
+        Assert.Equal("40+40", n.TemperatureChangeDifferentialResistanceValueDecode)
     End Sub
 End Class

@@ -28,6 +28,22 @@ Public Class CLaminateTests
     End Sub
 
     <Fact>
+    Public Sub CalculatesThreePanesWithTwoInterlayers()
+        Dim laminate As New CLaminate
+        laminate.AddGlass(1, 4, CIGUTests.Flat(0.89), 0, 0)
+        laminate.AddInterlayer(7, 0.76, CIGUTests.Flat(0.9))
+        laminate.AddGlass(2, 4, CIGUTests.Flat(0.89), 0, 0)
+        laminate.AddInterlayer(7, 0.38, CIGUTests.Flat(0.9))
+        laminate.AddGlass(3, 6, CIGUTests.Flat(0.89), 0, 0)
+
+        Assert.True(laminate.Validate())
+        Assert.Equal("", laminate.ErrorMessage)
+        Assert.True(laminate.Calculate())
+        Assert.Equal(15.14, laminate.Thickness, 4)
+        Assert.Equal((14 + 1.14 / 0.2) / 15.14, laminate.resistivity, 4)
+    End Sub
+
+    <Fact>
     Public Sub ThirdInterlayerLeavesMessage()
         Dim laminate As New CLaminate
         For i As Short = 1 To 3

@@ -34,7 +34,7 @@ INSERT INTO PRODUCTS VALUES
 -- 6 burglar, 10 pendulum body impact, 11 temperature change differential.
 CREATE TABLE [VALUES] (id INT PRIMARY KEY, characteristic_id INT, code NVARCHAR(20));
 INSERT INTO [VALUES] VALUES (1, 2, 'A1'), (2, 3, 'NPD'), (3, 4, 'NPD'), (4, 5, 'NPD'), (5, 6, 'NPD'),
-    (6, 10, 'NPD'), (7, 10, '1(C)1'), (8, 11, '40'), (9, 11, '200');
+    (6, 10, 'NPD'), (7, 10, '1(C)1'), (8, 11, '40'), (9, 11, '200'), (10, 11, 'NPD');
 
 CREATE TABLE PRODUCT_THICKNESSES (id INT PRIMARY KEY, product_id INT, thickness_id INT,
     resistivity REAL, emissivity1 REAL, emissivity2 REAL, flip_spectral_data BIT NOT NULL DEFAULT 0,
@@ -50,7 +50,8 @@ INSERT INTO PRODUCT_THICKNESSES VALUES
     (4, 3, 2, 1.0, 0.30, 0.837, 0, 2, NULL, 6, NULL, NULL, 1, 2, 3, 4, 5, 7, 9, 9, 'NPD'),
     (5, 4, 3, 1.1, 0.837, 0.837, 0, NULL, NULL, 8, 0.76, NULL, 1, 2, 3, 4, 5, 7, 8, NULL, '8.8'),
     (6, 4, 4, 1.1, 0.837, 0.837, 0, NULL, NULL, 12, 0.38, NULL, 1, 2, 3, 4, 5, 7, 8, NULL, '12.4'),
-    (7, 5, 3, 1.1, 0.837, 0.837, 0, NULL, NULL, 8, 0.76, NULL, 1, 2, 3, 4, 5, 7, 8, NULL, '8.8');
+    (7, 5, 3, 1.1, 0.837, 0.837, 0, NULL, NULL, 8, 0.76, NULL, 1, 2, 3, 4, 5, 7, 8, NULL, '8.8'),
+    (8, 1, 1, 1.0, 0.837, 0.837, 0, NULL, NULL, 4, NULL, NULL, 1, 2, 3, 4, 5, 6, 10, NULL, '4');
 CREATE TABLE PRODUCT_THICKNESS_COUNTRY_LINKS (product_thickness_id INT, country_id INT);
 INSERT INTO PRODUCT_THICKNESS_COUNTRY_LINKS VALUES (1, 1), (2, 1), (3, 1), (4, 1), (5, 1);
 

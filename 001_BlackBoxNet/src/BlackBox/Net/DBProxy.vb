@@ -20,11 +20,11 @@ Friend Class DBProxy
         Try
             cadap.Fill(localDataSet)
         Catch ex As SqlCeException
-            Dim msg As String = "\r\nFailure executing '" & command.CommandText & "' Parameters:\r\n"
+            Dim msg As String = vbCrLf & "Failure executing '" & command.CommandText & "' Parameters:" & vbCrLf
             Dim param As SqlCeParameter
 
             For Each param In command.Parameters
-                msg += param.ParameterName & "=[" & param.Value & "]\r\n"
+                msg += param.ParameterName & "=[" & param.Value & "]" & vbCrLf
             Next
             Throw New Exception(msg, ex)
         End Try
