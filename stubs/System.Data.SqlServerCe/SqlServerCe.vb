@@ -120,6 +120,8 @@ Namespace System.Data.SqlServerCe
     End Class
 
     Public Class SqlCeCommand
+        Implements IDisposable
+
         Public Property CommandText() As String
         Public Property CommandType() As CommandType = CommandType.Text
         Public Property Connection() As SqlCeConnection
@@ -165,6 +167,12 @@ Namespace System.Data.SqlServerCe
             Next
             Return command
         End Function
+
+        ''' <summary>
+        ''' Holds nothing to release: each run makes its SQLite command afresh.
+        ''' </summary>
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
 
         ''' <summary>
         ''' SQL Server Compact's IsNull, + beside a string literal, INSERT without INTO and a number

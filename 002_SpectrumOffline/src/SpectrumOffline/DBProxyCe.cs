@@ -38,18 +38,22 @@ namespace SpectrumOffline
 
         /// <summary>
         /// Runs any SQL text as is, so callers must build it themselves. The connection and command
-        /// are never closed here.
+        /// are disposed before it returns, whether the statement succeeds or throws.
         /// </summary>
         public static void LocalExecuteSQL(string sql)
         {
             string local_ce_connection_string = Settings.Default.local_ce_connection_string;
-            SqlCeConnection con = new SqlCeConnection(local_ce_connection_string);
-            con.Open();
-            SqlCeCommand cmd = con.CreateCommand();
-            cmd.CommandText = sql;
-            cmd.CommandType = CommandType.Text;
-            // ExecuteScalar is used only to run the statement; the result is discarded.
-            cmd.ExecuteScalar();
+            using (SqlCeConnection con = new SqlCeConnection(local_ce_connection_string))
+            {
+                con.Open();
+                using (SqlCeCommand cmd = con.CreateCommand())
+                {
+                    cmd.CommandText = sql;
+                    cmd.CommandType = CommandType.Text;
+                    // ExecuteScalar is used only to run the statement; the result is discarded.
+                    cmd.ExecuteScalar();
+                }
+            }
         }
 
         /// <summary>

@@ -26,6 +26,8 @@ namespace SpectrumOffline
         private void Search_Click(object sender, EventArgs e)
         {
             this.Cursor = Cursors.WaitCursor;
+            // Off while rows are added, so a click during DoEvents cannot start a second search.
+            Search.Enabled = false;
             Counter.Text = "";
             norows.Visible = false;
             // A blank or non-numeric box fails to parse and stays 0, so it counts as not entered.
@@ -102,6 +104,7 @@ namespace SpectrumOffline
                     norows.Visible = true;
                 }
             }
+            Search.Enabled = true;
             this.Cursor = Cursors.Default;
         }
 

@@ -109,7 +109,7 @@ namespace SpectrumOffline
                     if ( h2 )
                     {
                         r = "l_glass_coating_h";
-                        rThick = 1;
+                        rThick = 2;
                         oneGlassHasHCoating = true;
                     }
                     else
@@ -125,8 +125,7 @@ namespace SpectrumOffline
                     {
                         SwapCoatingSides( ref l, ref r );
                         SwapCoatingSides( ref lThick, ref rThick );
-                        if ( h1 )
-                            oneGlassHasHCoating = true;
+                        oneGlassHasHCoating = h1;
                     }
 
                     pb = new PictureBox();

@@ -109,11 +109,11 @@ namespace SpectrumOffline
                                 m++;
                             }
                         }
-                        input_signature.Replace("se", "ga");
+                        string optical_signature = input_signature.Replace("se", "ga");
                         // Values are recalculated for every row each time the form loads. uv and
                         // optical_db_name are passed by ref and may carry over from one row to the
                         // next.
-                        igu = importer.CalculateOptical(ref input_signature, ref uv, ref optical_db_name, ref connection_string, ref calculation_standard);
+                        igu = importer.CalculateOptical(ref optical_signature, ref uv, ref optical_db_name, ref connection_string, ref calculation_standard);
 
                         string s_u_value;
                         // With u = 1.234, a setting of 1 shows "1.2". Any other setting shows

@@ -34,12 +34,10 @@ namespace Spectrum.Data {
 
             try {
                 SqlDataAdapter da = new SqlDataAdapter(command);
-                // The parsed value in this block is discarded. The next line parses the setting
-                // again, so an empty or missing CommandTimeout makes the call throw.
-                if (ConfigurationSettings.AppSettings["CommandTimeout"].Length > 0) {
-                    int timeout = int.Parse(ConfigurationSettings.AppSettings["CommandTimeout"]);
+                // An empty or missing CommandTimeout keeps the command's default timeout.
+                if (!string.IsNullOrEmpty(ConfigurationSettings.AppSettings["CommandTimeout"])) {
+                    command.CommandTimeout = int.Parse(ConfigurationSettings.AppSettings["CommandTimeout"]);
                 }
-                command.CommandTimeout = int.Parse(ConfigurationSettings.AppSettings["CommandTimeout"]);
                 // Fill opens and closes the connection itself because it is passed in closed.
                 da.Fill(ds);
 
@@ -74,10 +72,9 @@ namespace Spectrum.Data {
             command.Connection = new SqlConnection(ConfigurationSettings.AppSettings[connection_string]);
 
             try {
-                if (ConfigurationSettings.AppSettings["CommandTimeout"].Length > 0) {
-                    int timeout = int.Parse(ConfigurationSettings.AppSettings["CommandTimeout"]);
+                if (!string.IsNullOrEmpty(ConfigurationSettings.AppSettings["CommandTimeout"])) {
+                    command.CommandTimeout = int.Parse(ConfigurationSettings.AppSettings["CommandTimeout"]);
                 }
-                command.CommandTimeout = int.Parse(ConfigurationSettings.AppSettings["CommandTimeout"]);
                 command.Connection.Open();
                 return command.ExecuteScalar();
             }
