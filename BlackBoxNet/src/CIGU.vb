@@ -124,9 +124,9 @@ Imports System.Data.SqlServerCe
 
         ' taRA, k1, k2 and CHI1C2 are set nowhere else here, so Calculate_qi must follow the two
         ' calls before it.
-        Module3.CalcAbs(m_trans, m_reflex1, m_reflex2, taRA, m_num_glazings)
-        Module2.Uvalue1_Calculate_U_Value(m_calculation_standard, 0, m_num_glazings, m_glass_thickness, m_glass_resistivity, m_argon, m_krypton, m_sf, m_xenon, m_spacer_thickness, m_em1, m_em2, m_U, Ra, k1, k2, CHI1C2)
-        Module3.Calculate_qi(m_trans, m_reflex1, m_reflex2, taRA, CHI1C2, k1, k2, m_num_glazings, TETHT, qi)
+        SolarOptics.CalcAbs(m_trans, m_reflex1, m_reflex2, taRA, m_num_glazings)
+        UValueCalculation.Uvalue1_Calculate_U_Value(m_calculation_standard, 0, m_num_glazings, m_glass_thickness, m_glass_resistivity, m_argon, m_krypton, m_sf, m_xenon, m_spacer_thickness, m_em1, m_em2, m_U, Ra, k1, k2, CHI1C2)
+        SolarOptics.Calculate_qi(m_trans, m_reflex1, m_reflex2, taRA, CHI1C2, k1, k2, m_num_glazings, TETHT, qi)
 
         ' AddGlass never writes row 0; it is read only after the module calls above.
         For k = 280 To 2500 Step 5
@@ -137,13 +137,13 @@ Imports System.Data.SqlServerCe
         m_LT = 0
         m_LR1 = 0
         m_LR2 = 0
-        Module3.EN410_Values(FIRST_GROUP, RNC2, KPRIMC2, m_UV, m_UVA, m_UVB, m_LT, m_LR1, m_LR2, m_TE, m_R1E, m_R2E, m_A1, m_A2, m_TEHT, m_CRI, m_em1(1))
+        SolarOptics.EN410_Values(FIRST_GROUP, RNC2, KPRIMC2, m_UV, m_UVA, m_UVB, m_LT, m_LR1, m_LR2, m_TE, m_R1E, m_R2E, m_A1, m_A2, m_TEHT, m_CRI, m_em1(1))
         ' Replaces whatever EN410_Values left in m_TEHT with direct plus secondary, e.g. 0.60 +
         ' 0.05 = 0.65.
         m_TEHT = m_TE + TETHT
         ' Runs after EN410_Values, so the m_UV from this call is the one kept.
-        Module3.EN410_UV(FIRST_GROUP, m_UV)
-        Call Module1.Calc_Ra(FIRST_GROUP, m_CRI, m_Ri)
+        SolarOptics.EN410_UV(FIRST_GROUP, m_UV)
+        Call ColourRendering.Calc_Ra(FIRST_GROUP, m_CRI, m_Ri)
         Calculate = True
 
     End Function

@@ -154,7 +154,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
         Next
 
         ' Thickness and resistivity come only from this call and stay 0 until Calculate runs it.
-        Module99.CalcTR1R2(m_glass_ts, m_interlayer_ts, ratio, ratioInterlayer, m_glass_thicknesses, m_interlayer_thicknesses,
+        LaminateOptics.CalcTR1R2(m_glass_ts, m_interlayer_ts, ratio, ratioInterlayer, m_glass_thicknesses, m_interlayer_thicknesses,
         m_num_glazings, m_num_interlayers, m_coating1_ts, m_coating2_ts,
         m_coating1_r1s, m_coating1_r2s, m_coating2_r1s, m_coating2_r2s, m_coated_side, m_trans1,
          m_reflex11, m_reflex12, m_thickness, m_resistivity)

@@ -1,4 +1,4 @@
-Module Module99
+Module LaminateOptics
 
     Private GlassTint(20, 2500) As Single, InterlayerTint(20, 2500) As Single  ' get large due to weird setup here 20 first position for fixed value and 2500 as lambda
     ''' <summary>

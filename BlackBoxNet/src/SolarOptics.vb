@@ -1,6 +1,6 @@
 Option Explicit On 
 Imports System.Math
-Module Module3
+Module SolarOptics
 
 Dim wave() As Single
 Dim gsol() As Single

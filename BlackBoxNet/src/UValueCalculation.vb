@@ -1,6 +1,6 @@
 Option Strict Off
 Option Explicit On
-Module Module2
+Module UValueCalculation
 
 
     ''' <summary>

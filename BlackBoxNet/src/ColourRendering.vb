@@ -5,7 +5,7 @@ Option Explicit On
 ''' All intermediate values are module-level fields shared by every call of Calc_Ra. Each call
 ''' reloads the tables and overwrites these fields, so no result carries over between calls.
 ''' </summary>
-Module Module1
+Module ColourRendering
     ' Calculates General Colour Rendering Index Ra according to 
     ' publication CIE 13.3-1995.
 
