@@ -109,41 +109,41 @@ Imports System.Data.SqlServerCe
 
     Public Function Calculate() As Boolean
         Dim k As Short
-        Dim RNC2(2500) As Single
-        Dim KPRIMC2(2500) As Single
-        Dim taRA(4, 2600) As Single
-        Dim Ra(3) As Single
-        Dim k1, k2 As Single
-        Dim qi(4) As Single
-        Dim TETHT As Single
-        Dim CHI1C2(4) As Single
-        Dim FIRST_GROUP(2500) As Single
+        Dim reflex11(2500) As Single
+        Dim reflex12(2500) As Single
+        Dim abss(MAX_GLAZINGS, 2600) As Single
+        Dim hs(MAX_GLAZINGS - 1) As Single
+        Dim he, hi As Single
+        Dim ae(MAX_GLAZINGS) As Single
+        Dim qi As Single
+        Dim gap_cond(MAX_GLAZINGS) As Single
+        Dim trans1(2500) As Single
 
         ' Returns False without computing, and earlier results stay as they were.
         If (m_num_glazings - m_num_spacers) <> 1 Then Exit Function 'Number of glazings and number of spacers do not agree
 
-        ' taRA, k1, k2 and CHI1C2 are set nowhere else here, so Calculate_qi must follow the two
+        ' abss, he, hi and gap_cond are set nowhere else here, so Calculate_qi must follow the two
         ' calls before it.
-        SolarOptics.CalcAbs(m_trans, m_reflex1, m_reflex2, taRA, m_num_glazings)
-        UValueCalculation.Uvalue1_Calculate_U_Value(m_calculation_standard, 0, m_num_glazings, m_glass_thickness, m_glass_resistivity, m_argon, m_krypton, m_sf, m_xenon, m_spacer_thickness, m_em1, m_em2, m_U, Ra, k1, k2, CHI1C2)
-        SolarOptics.Calculate_qi(m_trans, m_reflex1, m_reflex2, taRA, CHI1C2, k1, k2, m_num_glazings, TETHT, qi)
+        SolarOptics.CalcAbs(m_trans, m_reflex1, m_reflex2, abss, m_num_glazings)
+        UValueCalculation.Uvalue1_Calculate_U_Value(m_calculation_standard, 0, m_num_glazings, m_glass_thickness, m_glass_resistivity, m_argon, m_krypton, m_sf, m_xenon, m_spacer_thickness, m_em1, m_em2, m_U, hs, he, hi, gap_cond)
+        SolarOptics.Calculate_qi(m_trans, m_reflex1, m_reflex2, abss, gap_cond, he, hi, m_num_glazings, qi, ae)
 
         ' AddGlass never writes row 0; it is read only after the module calls above.
         For k = 280 To 2500 Step 5
-            FIRST_GROUP(k) = m_trans(0, k)
-            RNC2(k) = m_reflex1(0, k)
-            KPRIMC2(k) = m_reflex2(0, k)
+            trans1(k) = m_trans(0, k)
+            reflex11(k) = m_reflex1(0, k)
+            reflex12(k) = m_reflex2(0, k)
         Next
         m_LT = 0
         m_LR1 = 0
         m_LR2 = 0
-        SolarOptics.EN410_Values(FIRST_GROUP, RNC2, KPRIMC2, m_UV, m_UVA, m_UVB, m_LT, m_LR1, m_LR2, m_TE, m_R1E, m_R2E, m_A1, m_A2, m_TEHT, m_CRI, m_em1(1))
+        SolarOptics.EN410_Values(trans1, reflex11, reflex12, m_UV, m_UVA, m_UVB, m_LT, m_LR1, m_LR2, m_TE, m_R1E, m_R2E, m_A1, m_A2, m_TEHT, m_CRI, m_em1(1))
         ' Replaces whatever EN410_Values left in m_TEHT with direct plus secondary, e.g. 0.60 +
         ' 0.05 = 0.65.
-        m_TEHT = m_TE + TETHT
+        m_TEHT = m_TE + qi
         ' Runs after EN410_Values, so the m_UV from this call is the one kept.
-        SolarOptics.EN410_UV(FIRST_GROUP, m_UV)
-        Call ColourRendering.Calc_Ra(FIRST_GROUP, m_CRI, m_Ri)
+        SolarOptics.EN410_UV(trans1, m_UV)
+        Call ColourRendering.Calc_Ra(trans1, m_CRI, m_Ri)
         Calculate = True
 
     End Function
