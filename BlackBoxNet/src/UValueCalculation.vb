@@ -18,7 +18,7 @@ Module UValueCalculation
     '----This subroutine is the horizontally arranged network branch area of Uvalue calculation for multi glazings----
     Public Sub Uvalue1_Calculate_U_Value(ByRef standard As String, ByRef angle As Single, ByRef num_glazings As Single, ByRef thicknesses() As Single, ByRef resistivities() As Single, ByRef Argon() As Single, ByRef Krypton() As Single, ByRef SF() As Single, ByRef Xenon() As Single, ByRef spaces() As Single, ByRef em1() As Single, ByRef em2() As Single, ByRef Uvalue As Single, ByRef hs() As Single, ByRef he As Single, ByRef hi As Single, ByRef gap_cond() As Single)
 
-        Dim air As Short, AR_ As Short, Kr_ As Short, SF8 As Short
+        Dim air As Short, Ar_ As Short, Kr_ As Short, Xn_ As Short
         Dim meantemperature As Single
         Dim spaceheat As Single, space As Single
         Dim gi As Short, temp1 As Single, temp2 As Single
@@ -63,22 +63,21 @@ Module UValueCalculation
 
                 ' Gap gi lies between pane gi and pane gi + 1, so it uses em2(gi) and em1(gi + 1).
                 For gi = 1 To num_glazings - 1
-                    air = Argon(gi)
+                    Ar_ = Argon(gi)
                     SF_ = SF(gi)
                     Kr_ = Krypton(gi)
-                    SF8 = Xenon(gi)
-                    ' Whatever is left to 100 % after the listed gases is treated as air; air
-                    ' holds the Argon share. The Short locals round any fractional percentages to
-                    ' whole numbers.
-                    AR_ = 100 - air - SF_ - Kr_ - SF8
-                    Uvalue4_EN673_gas_properties(AR_, air, SF_, Kr_, SF8, meantemp_in, rho, mu, Lambda, cap)
+                    Xn_ = Xenon(gi)
+                    ' Whatever is left to 100 % after the listed gases is treated as air. The Short
+                    ' locals round any fractional percentages to whole numbers.
+                    air = 100 - Ar_ - SF_ - Kr_ - Xn_
+                    Uvalue4_EN673_gas_properties(air, Ar_, SF_, Kr_, Xn_, meantemp_in, rho, mu, Lambda, cap)
                     ' Each gap gets its share fg of the total temperature difference. On the first
                     ' pass with three panes under EN, each gap gets 0.5 * 15 = 7.5 K.
                     spaceheat = fg(gi) * meantemperature
                     space = spaces(gi)
                     temp1 = em2(gi)
                     temp2 = em1(gi + 1)
-                    Uvalue2_Calculate_hs_Space(AR_, air, SF_, Kr_, SF8, standard, meantemp_in, spaceheat, rho, mu, Lambda, cap, num_glazings, gi, space, temp1, temp2, conv, angle)
+                    Uvalue2_Calculate_hs_Space(air, Ar_, SF_, Kr_, Xn_, standard, meantemp_in, spaceheat, rho, mu, Lambda, cap, num_glazings, gi, space, temp1, temp2, conv, angle)
                     hs(gi) = conv
                 Next
 
@@ -202,10 +201,10 @@ Module UValueCalculation
 
     Private Sub Uvalue4_EN673_gas_properties(ByRef air As Single, ByRef Ar As Single, ByRef SF6 As Single, ByRef Kr As Single, ByRef Xn As Short, ByRef meanT As Single, ByRef rho As Single, ByRef mu As Single, ByRef Lambda As Single, ByRef cap As Single)
 
-        Dim rho_air As Single, rho_AR_ As Single, rho_SF8 As Single, rho_Kr As Single, rho_Xn As Single
-        Dim pair As Single, pAR_ As Single, pSF8 As Single, pKr As Single, pXn As Single
-        Dim LambdaAir As Single, LambdaAR_ As Single, LambdaSF8 As Single, LambdaKr As Single, LambdaXn As Single
-        Dim capair As Single, capAR_ As Single, capSF8 As Single, capKr As Single, capXn As Single
+        Dim rho_air As Single, rho_AR_ As Single, rho_SF6 As Single, rho_Kr As Single, rho_Xn As Single
+        Dim pair As Single, pAR_ As Single, pSF6 As Single, pKr As Single, pXn As Single
+        Dim LambdaAir As Single, LambdaAR_ As Single, LambdaSF6 As Single, LambdaKr As Single, LambdaXn As Single
+        Dim capair As Single, capAR_ As Single, capSF6 As Single, capKr As Single, capXn As Single
 
         ' A gas with zero share skips its fits; its locals stay 0 and add nothing to the mixture.
         If air = 0 Then
@@ -227,10 +226,10 @@ Module UValueCalculation
         If SF6 = 0 Then
             GoTo 7
         End If
-        rho_SF8 = 6.602 - 0.0242 * meanT
-        pSF8 = 0.00001421 + 0.000000038 * meanT
-        LambdaSF8 = 0.01197 + 0.000078 * meanT
-        capSF8 = 614
+        rho_SF6 = 6.602 - 0.0242 * meanT
+        pSF6 = 0.00001421 + 0.000000038 * meanT
+        LambdaSF6 = 0.01197 + 0.000078 * meanT
+        capSF6 = 614
 7:
         If Kr = 0 Then
             GoTo 8
@@ -250,10 +249,10 @@ Module UValueCalculation
 9:
         ' Properties are mixed linearly by volume percent. At 10 °C, 90 % argon with 10 % air
         ' gives Lambda = 0.01765.
-        rho = (rho_air * air + rho_AR_ * Ar + rho_SF8 * SF6 + rho_Kr * Kr + rho_Xn * Xn) * 0.01
-        mu = (pair * air + pAR_ * Ar + pSF8 * SF6 + pKr * Kr + pXn * Xn) * 0.01
-        Lambda = (LambdaAir * air + LambdaAR_ * Ar + LambdaSF8 * SF6 + LambdaKr * Kr + LambdaXn * Xn) * 0.01
-        cap = (capair * air + capAR_ * Ar + capSF8 * SF6 + capKr * Kr + capXn * Xn) * 0.01
+        rho = (rho_air * air + rho_AR_ * Ar + rho_SF6 * SF6 + rho_Kr * Kr + rho_Xn * Xn) * 0.01
+        mu = (pair * air + pAR_ * Ar + pSF6 * SF6 + pKr * Kr + pXn * Xn) * 0.01
+        Lambda = (LambdaAir * air + LambdaAR_ * Ar + LambdaSF6 * SF6 + LambdaKr * Kr + LambdaXn * Xn) * 0.01
+        cap = (capair * air + capAR_ * Ar + capSF6 * SF6 + capKr * Kr + capXn * Xn) * 0.01
 
     End Sub
     '--------------------------------------------------------------------------------------------------------------------
