@@ -102,11 +102,11 @@ Public Sub CalcAbs(ByRef TS(,) As Single, ByRef R1s(,) As Single, ByRef R2s(,) A
 End Sub
 
 Public Sub Calculate_qi(ByRef trans(,) As Single, ByRef reflex1(,) As Single, ByRef reflex2(,) As Single, ByRef abss(,) As Single, ByRef gap_cond() As Single, ByRef he As Single, ByRef hi As Single, ByRef num_glazings As Integer, ByRef qi As Single, ByRef ae() As Single)
-    Dim abcd(2600) As Single
-    Dim efgh(2600) As Single
-    Dim ijkl(2600) As Single
+    Dim abs1(2600) As Single
+    Dim abs2(2600) As Single
+    Dim abs3(2600) As Single
 
-    Dim mnop(2600) As Single
+    Dim abs4(2600) As Single
     Dim asolar As String
     Dim xf As Single
 
@@ -116,9 +116,9 @@ Public Sub Calculate_qi(ByRef trans(,) As Single, ByRef reflex1(,) As Single, By
         ' Only 5 nm points are copied. Entries 280..295 come from the caller, because CalcAbs
         ' starts at 300.
         For xf = 280 To 2500 Step 5
-            abcd(CInt(xf)) = abss(1, CInt(xf))
+            abs1(CInt(xf)) = abss(1, CInt(xf))
         Next
-        Call EN410_Solar_Calculation(abcd, ae(1), asolar)
+        Call EN410_Solar_Calculation(abs1, ae(1), asolar)
         ' Single pane example: ae=0.1, hi=8, he=23 gives qi=0.1*8/31≈0.026.
         qi = ae(1) * hi / (hi + he)
         ' For one pane the combined spectra at index 0 are a copy of pane 1 at every nm, not only
@@ -132,70 +132,70 @@ Public Sub Calculate_qi(ByRef trans(,) As Single, ByRef reflex1(,) As Single, By
 
     If num_glazings = 2 Then
         For xf = 280 To 2500 Step 5
-            abcd(CInt(xf)) = abss(1, CInt(xf))
+            abs1(CInt(xf)) = abss(1, CInt(xf))
         Next
         For xf = 280 To 2500 Step 5
-            efgh(CInt(xf)) = abss(2, CInt(xf))
+            abs2(CInt(xf)) = abss(2, CInt(xf))
         Next
 
-        Call EN410_Solar_Calculation(abcd, ae(1), asolar)
-        Call EN410_Solar_Calculation(efgh, ae(2), asolar)
-        Dim xabcd As Single
+        Call EN410_Solar_Calculation(abs1, ae(1), asolar)
+        Call EN410_Solar_Calculation(abs2, ae(2), asolar)
+        Dim numerator As Single
         ' Example: ae1=0.1, ae2=0.05, he=23, hi=8, gap_cond(1)=3 give 0.0232/0.502, so qi≈0.046.
-        xabcd = (ae(1) + ae(2)) / he + ae(2) * 1 / gap_cond(1)
-        Dim xefgh As Single
-        xefgh = (1 / hi) + (1 / he) + (1 / gap_cond(1))
-        qi = xabcd / xefgh
+        numerator = (ae(1) + ae(2)) / he + ae(2) * 1 / gap_cond(1)
+        Dim denominator As Single
+        denominator = (1 / hi) + (1 / he) + (1 / gap_cond(1))
+        qi = numerator / denominator
 
     End If
 
 
     If num_glazings = 3 Then
         For xf = 280 To 2500 Step 5
-            abcd(CInt(xf)) = abss(1, CInt(xf))
+            abs1(CInt(xf)) = abss(1, CInt(xf))
         Next
         For xf = 280 To 2500 Step 5
-            efgh(CInt(xf)) = abss(2, CInt(xf))
+            abs2(CInt(xf)) = abss(2, CInt(xf))
         Next
         For xf = 280 To 2500 Step 5
-            ijkl(CInt(xf)) = abss(3, CInt(xf))
+            abs3(CInt(xf)) = abss(3, CInt(xf))
         Next
-        Call EN410_Solar_Calculation(abcd, ae(1), asolar)
-        Call EN410_Solar_Calculation(efgh, ae(2), asolar)
-        Call EN410_Solar_Calculation(ijkl, ae(3), asolar)
-        Dim xabcd As Single
-        xabcd = ae(3) / gap_cond(2) + (ae(3) + ae(2)) / gap_cond(1) + (ae(3) + ae(2) + ae(1)) / he
-        Dim xefgh As Single
-        xefgh = (1 / hi) + (1 / he) + (1 / gap_cond(1)) + (1 / gap_cond(2))
+        Call EN410_Solar_Calculation(abs1, ae(1), asolar)
+        Call EN410_Solar_Calculation(abs2, ae(2), asolar)
+        Call EN410_Solar_Calculation(abs3, ae(3), asolar)
+        Dim numerator As Single
+        numerator = ae(3) / gap_cond(2) + (ae(3) + ae(2)) / gap_cond(1) + (ae(3) + ae(2) + ae(1)) / he
+        Dim denominator As Single
+        denominator = (1 / hi) + (1 / he) + (1 / gap_cond(1)) + (1 / gap_cond(2))
 
-        qi = xabcd / xefgh
+        qi = numerator / denominator
 
     End If
 
 
     If num_glazings = 4 Then
         For xf = 280 To 2500 Step 5
-            abcd(CInt(xf)) = abss(1, CInt(xf))
+            abs1(CInt(xf)) = abss(1, CInt(xf))
         Next
         For xf = 280 To 2500 Step 5
-            efgh(CInt(xf)) = abss(2, CInt(xf))
+            abs2(CInt(xf)) = abss(2, CInt(xf))
         Next
         For xf = 280 To 2500 Step 5
-            ijkl(CInt(xf)) = abss(3, CInt(xf))
+            abs3(CInt(xf)) = abss(3, CInt(xf))
         Next
         For xf = 280 To 2500 Step 5
-            mnop(CInt(xf)) = abss(4, CInt(xf))
+            abs4(CInt(xf)) = abss(4, CInt(xf))
         Next
-        Call EN410_Solar_Calculation(abcd, ae(1), asolar)
-        Call EN410_Solar_Calculation(efgh, ae(2), asolar)
-        Call EN410_Solar_Calculation(ijkl, ae(3), asolar)
-        Call EN410_Solar_Calculation(mnop, ae(4), asolar)
+        Call EN410_Solar_Calculation(abs1, ae(1), asolar)
+        Call EN410_Solar_Calculation(abs2, ae(2), asolar)
+        Call EN410_Solar_Calculation(abs3, ae(3), asolar)
+        Call EN410_Solar_Calculation(abs4, ae(4), asolar)
 
-        Dim xabcd As Single
-        xabcd = (ae(1) + ae(2) + ae(3) + ae(4)) / he + (ae(2) + ae(3) + ae(4)) / gap_cond(1) + (ae(3) + ae(4)) / gap_cond(2) + (ae(4)) / gap_cond(3)
-        Dim xefgh As Single
-        xefgh = (1 / hi) + (1 / he) + (1 / gap_cond(1)) + (1 / gap_cond(2)) + (1 / gap_cond(3))
-        qi = xabcd / xefgh
+        Dim numerator As Single
+        numerator = (ae(1) + ae(2) + ae(3) + ae(4)) / he + (ae(2) + ae(3) + ae(4)) / gap_cond(1) + (ae(3) + ae(4)) / gap_cond(2) + (ae(4)) / gap_cond(3)
+        Dim denominator As Single
+        denominator = (1 / hi) + (1 / he) + (1 / gap_cond(1)) + (1 / gap_cond(2)) + (1 / gap_cond(3))
+        qi = numerator / denominator
     End If
 End Sub
 
