@@ -183,8 +183,8 @@ err_handler:
 
         On Error GoTo err_handler
 
-        Dim product_thickness_id As Short = 0
-        Dim interlayer_id As Short = 0
+        Dim pane_number As Short = 0
+        Dim cavity_number As Short = 0
         Dim item As CItem
 
         m_con = New SqlCeConnection
@@ -198,13 +198,13 @@ err_handler:
         ' Conditions are appended in order, each ending in " AND " plus vbCrLf, which is
         ' removed before the query runs.
         Dim sql As String = "SELECT * FROM LOOKUP_IGU_SOUND_INSULATION WHERE "
-        Dim sql_698 As String = "SELECT * FROM LOOKUP_IGU_FIRE_RESISTANCE WHERE "
+        Dim sql_fire As String = "SELECT * FROM LOOKUP_IGU_FIRE_RESISTANCE WHERE "
 
         Dim nonOptical As New CNonOptical
         Dim ds As DataSet
         Dim types As CNonOptical
         Dim cmd As New SqlCeCommand
-        Dim cmd_698 As New SqlCeCommand
+        Dim cmd_fire As New SqlCeCommand
 
         ' Defaults so that any value not found later is reported as NPD and not left empty.
         With nonOptical
@@ -218,20 +218,20 @@ err_handler:
 
             Select Case item.key
                 Case "ga", "se"
-                    interlayer_id += 1
-                    sql = sql & "gas_" & interlayer_id & "_id = " & CShort(item.id) & " AND " & vbCrLf
-                    sql = sql & "cavity_" & interlayer_id & "_min_width<= @cavity_" & interlayer_id & "_min AND cavity_" & interlayer_id & "_max_width >= @cavity_" & interlayer_id & "_max AND " & vbCrLf
+                    cavity_number += 1
+                    sql = sql & "gas_" & cavity_number & "_id = " & CShort(item.id) & " AND " & vbCrLf
+                    sql = sql & "cavity_" & cavity_number & "_min_width<= @cavity_" & cavity_number & "_min AND cavity_" & cavity_number & "_max_width >= @cavity_" & cavity_number & "_max AND " & vbCrLf
                     ' Minimum and maximum get the same cavity width, so a row matches when the
                     ' width lies inside its min/max range. Each command holds its own copy of
                     ' these parameters, so the shared names do not clash.
-                    cmd.Parameters.AddWithValue("@cavity_" & interlayer_id & "_min", CSng(item.Value))
-                    cmd.Parameters.AddWithValue("@cavity_" & interlayer_id & "_max", CSng(item.Value))
-                    sql_698 = sql_698 & "min_cavity_" & interlayer_id & "_thickness <= @cavity_" & interlayer_id & "_min AND max_cavity_" & interlayer_id & "_thickness >= @cavity_" & interlayer_id & "_max AND " & vbCrLf
-                    cmd_698.Parameters.AddWithValue("@cavity_" & interlayer_id & "_min", CSng(item.Value))
-                    cmd_698.Parameters.AddWithValue("@cavity_" & interlayer_id & "_max", CSng(item.Value))
+                    cmd.Parameters.AddWithValue("@cavity_" & cavity_number & "_min", CSng(item.Value))
+                    cmd.Parameters.AddWithValue("@cavity_" & cavity_number & "_max", CSng(item.Value))
+                    sql_fire = sql_fire & "min_cavity_" & cavity_number & "_thickness <= @cavity_" & cavity_number & "_min AND max_cavity_" & cavity_number & "_thickness >= @cavity_" & cavity_number & "_max AND " & vbCrLf
+                    cmd_fire.Parameters.AddWithValue("@cavity_" & cavity_number & "_min", CSng(item.Value))
+                    cmd_fire.Parameters.AddWithValue("@cavity_" & cavity_number & "_max", CSng(item.Value))
 
                 Case "pt", "la"
-                    product_thickness_id += 1
+                    pane_number += 1
                     If item.key = "la" Then
                         types = CalculateNonOpticalLaminate(item.id, m_con)
                         ' From here on item.id is the product thickness matched for the whole
@@ -262,16 +262,16 @@ err_handler:
 
                     ' The lookup tables have pane columns for panes 1 to 4 only; a fifth pane
                     ' raises an error and the whole result is abandoned.
-                    If product_thickness_id <= 4 Then 'possible up to 4 different panes
-                        sql = sql & "pane_" & product_thickness_id & "_process_type_id = " & m_non_optical_data("pt" & item.id).ProcessTypeID & " AND " & vbCrLf
+                    If pane_number <= 4 Then 'possible up to 4 different panes
+                        sql = sql & "pane_" & pane_number & "_process_type_id = " & m_non_optical_data("pt" & item.id).ProcessTypeID & " AND " & vbCrLf
                         ' CInt of a Boolean gives -1 for True, so multiplying by -1 writes 1
                         ' for a phonic pane and 0 otherwise, matching a 0/1 column.
-                        sql = sql & "pane_" & product_thickness_id & "_is_phonic = " & CInt(m_non_optical_data("pt" & item.id).IsPhonic) * -1 & " AND " & vbCrLf
-                        sql = sql & "pane_" & product_thickness_id & "_thickness_id= " & m_non_optical_data("pt" & item.id).ThicknessId & " AND " & vbCrLf
+                        sql = sql & "pane_" & pane_number & "_is_phonic = " & CInt(m_non_optical_data("pt" & item.id).IsPhonic) * -1 & " AND " & vbCrLf
+                        sql = sql & "pane_" & pane_number & "_thickness_id= " & m_non_optical_data("pt" & item.id).ThicknessId & " AND " & vbCrLf
 
                         If Not laminate Then
-                            sql_698 = sql_698 & "pane_" & product_thickness_id & "_product_type_id = " & m_non_optical_data("pt" & item.id).ProductTypeID & " AND " & vbCrLf
-                            sql_698 = sql_698 & "pane_" & product_thickness_id & "_thickness_id = " & m_non_optical_data("pt" & item.id).ThicknessID & " AND " & vbCrLf
+                            sql_fire = sql_fire & "pane_" & pane_number & "_product_type_id = " & m_non_optical_data("pt" & item.id).ProductTypeID & " AND " & vbCrLf
+                            sql_fire = sql_fire & "pane_" & pane_number & "_thickness_id = " & m_non_optical_data("pt" & item.id).ThicknessID & " AND " & vbCrLf
                         End If
                     Else
                         Err.Raise(-1, "CalculateNonOptical", "Wrong number of panes")
@@ -283,10 +283,10 @@ err_handler:
         If laminate Then
             nonOptical.ResistanceToFire = "NPD"
         Else
-            sql_698 = sql_698.Substring(0, sql_698.Length - 7)
-            cmd_698.CommandText = sql_698
-            cmd_698.Connection = m_con
-            ds = BlackBox.Net.DBProxy.Execute(cmd_698)
+            sql_fire = sql_fire.Substring(0, sql_fire.Length - 7)
+            cmd_fire.CommandText = sql_fire
+            cmd_fire.Connection = m_con
+            ds = BlackBox.Net.DBProxy.Execute(cmd_fire)
             If ds.Tables(0).Rows.Count > 0 Then
                 nonOptical.ResistanceToFire = ds.Tables(0).Rows(0)("fire_resistance")
             Else
@@ -425,7 +425,7 @@ err_handler:
     Private Function LoadSpectralDataProductThickness(ByRef product_thickness_id As Short, ByRef error_message As String, ByRef con As SqlCeConnection) As Boolean
 
         Dim pt As CSpectralDataProductThickness
-        Dim result_code As Integer
+        Dim column_number As Integer
 
         ' Indexes the collection directly, so LoadOpticalDataProductThickness must already
         ' have stored the "pt" entry for this id; that entry is then filled in place.
@@ -457,14 +457,14 @@ err_handler:
             ' Every column except the first and the last is taken to be a wavelength; its name
             ' is converted to a number and used to read the same column in both reflection
             ' tables, which must therefore have the same columns.
-            For result_code = 1 To ds.Tables(0).Columns.Count - 2
-                wavelength = ds.Tables(0).Columns(result_code).ColumnName()
+            For column_number = 1 To ds.Tables(0).Columns.Count - 2
+                wavelength = ds.Tables(0).Columns(column_number).ColumnName()
                 transmission = ds.Tables(0).Rows(0).Item(wavelength.ToString)
                 R1 = r_side_1.Tables(0).Rows(0).Item(wavelength.ToString)
                 R2 = r_side_2.Tables(0).Rows(0).Item(wavelength.ToString)
 
                 pt.Add(wavelength, transmission, R1, R2)
-            Next result_code
+            Next column_number
             ' Marks the shared entry so later calls for the same id return at once without
             ' querying again.
             pt.SpectralDataLoaded = True
@@ -497,7 +497,7 @@ err_handler:
 
         Dim c As New CSpectralDataCoating
         Dim cmd As New SqlCeCommand
-        Dim result_code As Integer
+        Dim row_number As Integer
 
         Dim ds As DataSet
         ds = BlackBox.Net.DBProxy.pr_get_spectral_data_coatings(coating_id, con)
@@ -509,15 +509,15 @@ err_handler:
             Dim R2 As Single
             Dim wavelength As Short
 
-            For result_code = 0 To ds.Tables(0).Rows.Count - 1
-                wavelength = ds.Tables(0).Rows(result_code)("wavelength_nm")
-                transmission = ds.Tables(0).Rows(result_code)("transmission")
-                R1 = ds.Tables(0).Rows(result_code)("reflection_side_1")
-                R2 = ds.Tables(0).Rows(result_code)("reflection_side_2")
+            For row_number = 0 To ds.Tables(0).Rows.Count - 1
+                wavelength = ds.Tables(0).Rows(row_number)("wavelength_nm")
+                transmission = ds.Tables(0).Rows(row_number)("transmission")
+                R1 = ds.Tables(0).Rows(row_number)("reflection_side_1")
+                R2 = ds.Tables(0).Rows(row_number)("reflection_side_2")
 
                 c.Add(wavelength, transmission, R1, R2)
 
-            Next result_code
+            Next row_number
             c.SpectralDataLoaded = True
 
             If m_spectral_data Is Nothing Then m_spectral_data = New Collection
@@ -620,7 +620,7 @@ err_handler:
 
         Dim interlayer As New CSpectralDataInterlayer
         Dim cmd As New SqlCeCommand
-        Dim result_code As Integer
+        Dim row_number As Integer
 
         Dim ds As DataSet
         ds = BlackBox.Net.DBProxy.pr_get_spectral_data_interlayer(interlayer_id, con)
@@ -630,12 +630,12 @@ err_handler:
             Dim transmittance As Single
             Dim wavelength As Short
 
-            For result_code = 0 To ds.Tables(0).Rows.Count - 1
-                wavelength = ds.Tables(0).Rows(result_code)("wavelength_nm")
-                transmittance = ds.Tables(0).Rows(result_code)("internal_transmittance")
+            For row_number = 0 To ds.Tables(0).Rows.Count - 1
+                wavelength = ds.Tables(0).Rows(row_number)("wavelength_nm")
+                transmittance = ds.Tables(0).Rows(row_number)("internal_transmittance")
 
                 interlayer.Add(wavelength, transmittance)
-            Next result_code
+            Next row_number
 
             If m_spectral_data Is Nothing Then m_spectral_data = New Collection
             m_spectral_data.Add(interlayer, "in" & interlayer_id)
@@ -826,8 +826,8 @@ err_handler:
     ''' </summary>
     Private Function CalculateNonOpticalLaminate(ByRef signature As String, ByRef con As SqlCeConnection) As CNonOptical
 
-        Dim product_thickness_id As Short = 0
-        Dim interlayer_id As Short = 0
+        Dim pane_number As Short = 0
+        Dim interlayer_number As Short = 0
         Dim item As CItem
         Dim types As CNonOptical
         Dim nonOptical As CNonOptical
@@ -862,15 +862,15 @@ err_handler:
         For Each item In ToCollection(signature)
             Select Case item.key
                 Case "pt"
-                    product_thickness_id += 1
+                    pane_number += 1
                     LoadNonOpticalDataProductThickness(CShort(item.id), ret_msg, con)
 
                     types = m_non_optical_data("pt" & item.id)
 
                     ' Pane thickness is sent rounded to a whole number, e.g. 3.8 becomes "4";
                     ' parameter names count panes from 1 in signature order.
-                    cmdBurglar.Parameters("@pane_" & product_thickness_id & "_thickness").Value = VB6.Format(types.ProductThickness, "0")
-                    cmdBullet.Parameters("@pane_" & product_thickness_id & "_thickness").Value = VB6.Format(types.ProductThickness, "0")
+                    cmdBurglar.Parameters("@pane_" & pane_number & "_thickness").Value = VB6.Format(types.ProductThickness, "0")
+                    cmdBullet.Parameters("@pane_" & pane_number & "_thickness").Value = VB6.Format(types.ProductThickness, "0")
 
                     total_thickness += types.ProductThickness
                     ' Folded over every pane, so the result depends on all panes rather than
@@ -879,13 +879,13 @@ err_handler:
 
 
                 Case "in"
-                    interlayer_id += 1
+                    interlayer_number += 1
 
                     interlayer_thickness += item.Value
 
                     ' Interlayer thickness is sent with two decimals, e.g. 0.76 gives "0.76".
-                    cmdBurglar.Parameters("@interlayer_" & interlayer_id & "_thickness").Value = VB6.Format(item.Value, "0.00")
-                    cmdBullet.Parameters("@interlayer_" & interlayer_id & "_thickness").Value = VB6.Format(item.Value, "0.00")
+                    cmdBurglar.Parameters("@interlayer_" & interlayer_number & "_thickness").Value = VB6.Format(item.Value, "0.00")
+                    cmdBullet.Parameters("@interlayer_" & interlayer_number & "_thickness").Value = VB6.Format(item.Value, "0.00")
 
                     cmdIsPhonic.Parameters("@interlayer_id").Value = item.id
                     cmdIsPhonic.ExecuteScalar()
