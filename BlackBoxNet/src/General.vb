@@ -9,17 +9,17 @@ Module General
     ''' </summary>
     Function SplitAlcibRow(ByRef row As String, ByRef field_number As Integer) As String
         Dim ptr As Integer
-        Dim dim_slab_number As Integer = 1
+        Dim field_start As Integer = 1
         ptr = 1
-        Do While ptr < field_number And (dim_slab_number > 0)
-            dim_slab_number = InStr(dim_slab_number, row, "|")
-            If dim_slab_number > 0 Then dim_slab_number += 1
+        Do While ptr < field_number And (field_start > 0)
+            field_start = InStr(field_start, row, "|")
+            If field_start > 0 Then field_start += 1
             ptr = ptr + 1
         Loop
         ' A field past the last pipe, or starting at or past the last character, is not read, so
         ' the function returns Nothing.
-        If dim_slab_number > 0 And dim_slab_number < Len(row) Then
-            SplitAlcibRow = Mid(row, dim_slab_number, InStr(dim_slab_number, row, "|") - dim_slab_number)
+        If field_start > 0 And field_start < Len(row) Then
+            SplitAlcibRow = Mid(row, field_start, InStr(field_start, row, "|") - field_start)
         End If
     End Function
 
@@ -223,7 +223,7 @@ notdebug:
         End If
     End Function
 
-    Sub msgbox_Renamed(ByRef msg As String)
+    Sub WriteToLog(ByRef msg As String)
         Const LOGFILE As String = "log.txt"
         ' File number 1 is used, so it must not be open elsewhere when this runs. log.txt is
         ' written in the current directory.
