@@ -135,8 +135,8 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
         Dim k As Short
         Dim totalThickness As Single
         Dim totalThicknessInterlayer As Single
-        Dim ratio(3) As Single
-        Dim ratioInterlayer(2) As Single
+        Dim ratio(MAX_GLAZINGS) As Single
+        Dim ratioInterlayer(MAX_GLAZINGS - 1) As Single
 
         ' Returns False without computing, and earlier results stay as they were.
         If m_num_glazings - m_num_interlayers <> 1 Then Exit Function
