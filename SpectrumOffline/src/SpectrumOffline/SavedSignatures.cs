@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Data;
 using System.Windows.Forms;
 using BlackBox.Net;
-using ADODB;
 
 namespace SpectrumOffline
 {
@@ -57,7 +56,6 @@ namespace SpectrumOffline
                     CIGU igu = new CIGU();
                     CNonOptical non_optical = new CNonOptical();
                     CCEMarkingImport importer = new CCEMarkingImport();
-                    Connection conn = new ConnectionClass();
                     string calculation_standard = Properties.Settings.Default.calculation_standard;
                     string connection_string = "Data Source = " + Application.StartupPath + "\\spectrum.sdf";
                     string uv = "";

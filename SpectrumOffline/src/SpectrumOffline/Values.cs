@@ -61,7 +61,6 @@ namespace SpectrumOffline
             // The signature is passed to the calculation with "se" replaced by "ga".
             string eu_sig = sig.Replace("se", "ga");
 
-            ADODB.Connection con = new ADODB.Connection();
             // The connection string points the calculation at spectrum.sdf in the application
             // folder.
             string connString = "Data Source = " + application_path + "\\spectrum.sdf";
