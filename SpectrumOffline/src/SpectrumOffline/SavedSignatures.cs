@@ -54,12 +54,11 @@ namespace SpectrumOffline
                     grd.Columns["cavity_3"].HeaderText = DBProxyCe.uf_text_item_decode(9123);
                     DataSet ds = DBProxyCe.bp_saved_signatures_list();
                     CIGU igu = new CIGU();
-                    CNonOptical non_optical = new CNonOptical();
                     CCEMarkingImport importer = new CCEMarkingImport();
                     string calculation_standard = Properties.Settings.Default.calculation_standard;
                     string connection_string = "Data Source = " + Application.StartupPath + "\\spectrum.sdf";
-                    string uv = "";
-                    string optical_db_name = "";
+                    string error_message = "";
+                    string warning_message = "";
                     for (int i = 0; i < ds.Tables[0].Rows.Count; i++)
                     {
                         // k counts glasses and m counts gaps. Each fills the next slot, so more
@@ -73,7 +72,7 @@ namespace SpectrumOffline
 
                         IGU in_check_igu = new IGU(input_signature);
                         string[] glasses = new string[4];
-                        string[] gass = new string[3];
+                        string[] gasses = new string[3];
                         string[] cavities = new string[3];
                         // A Spacer and a Secondary fill the same gas and cavity slots, so cavity
                         // numbering follows their order in the signature.
@@ -94,7 +93,7 @@ namespace SpectrumOffline
                             {
                                 Spacer spr = (Spacer)item;
                                 string gas_desc = DBProxyCe.uf_gas_translation(spr.GasID);
-                                gass[m] = gas_desc;
+                                gasses[m] = gas_desc;
                                 cavities[m] = spr.mm.ToString();
                                 m++;
                             }
@@ -102,16 +101,16 @@ namespace SpectrumOffline
                             {
                                 Secondary scndr = (Secondary)item;
                                 string gas_desc = DBProxyCe.uf_gas_translation(scndr.GasID);
-                                gass[m] = gas_desc;
+                                gasses[m] = gas_desc;
                                 cavities[m] = scndr.mm.ToString();
                                 m++;
                             }
                         }
                         string optical_signature = input_signature.Replace("se", "ga");
-                        // Values are recalculated for every row each time the form loads. uv and
-                        // optical_db_name are passed by ref and may carry over from one row to the
-                        // next.
-                        igu = importer.CalculateOptical(ref optical_signature, ref uv, ref optical_db_name, ref connection_string, ref calculation_standard);
+                        // Values are recalculated for every row each time the form loads. The error
+                        // and warning messages are passed by ref and may carry over from one row to
+                        // the next.
+                        igu = importer.CalculateOptical(ref optical_signature, ref error_message, ref warning_message, ref connection_string, ref calculation_standard);
 
                         string s_u_value;
                         // With u = 1.234, a setting of 1 shows "1.2". Any other setting shows
@@ -139,9 +138,9 @@ namespace SpectrumOffline
                         grd.Rows[grd.Rows.Count - 1].Cells[7].Value = glasses[1];
                         grd.Rows[grd.Rows.Count - 1].Cells[8].Value = glasses[2];
                         grd.Rows[grd.Rows.Count - 1].Cells[9].Value = glasses[3];
-                        grd.Rows[grd.Rows.Count - 1].Cells[10].Value = gass[0];
-                        grd.Rows[grd.Rows.Count - 1].Cells[11].Value = gass[1];
-                        grd.Rows[grd.Rows.Count - 1].Cells[12].Value = gass[2];
+                        grd.Rows[grd.Rows.Count - 1].Cells[10].Value = gasses[0];
+                        grd.Rows[grd.Rows.Count - 1].Cells[11].Value = gasses[1];
+                        grd.Rows[grd.Rows.Count - 1].Cells[12].Value = gasses[2];
                         grd.Rows[grd.Rows.Count - 1].Cells[13].Value = cavities[0];
                         grd.Rows[grd.Rows.Count - 1].Cells[14].Value = cavities[1];
                         grd.Rows[grd.Rows.Count - 1].Cells[15].Value = cavities[2];                        
