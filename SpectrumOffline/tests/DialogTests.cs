@@ -112,7 +112,7 @@ public class DialogTests
         WhenOpen<InputBox>(dialog =>
         {
             dialog.Controls.Find("txt_comment", true)[0].Text = "Front door";
-            Click(dialog, "btk_ok");
+            Click(dialog, "btn_ok");
         });
         Click(main, "btn_comment");
         Assert.Equal("Front door", MainTests.Shown(main, "comment"));

@@ -29,21 +29,21 @@ namespace SpectrumOffline
         private void InitializeComponent()
         {
             System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(InputBox));
-            this.btk_ok = new System.Windows.Forms.Button();
+            this.btn_ok = new System.Windows.Forms.Button();
             this.btn_cancel = new System.Windows.Forms.Button();
             this.lbl_add_comment = new System.Windows.Forms.Label();
             this.txt_comment = new System.Windows.Forms.TextBox();
             this.SuspendLayout();
             // 
-            // btk_ok
+            // btn_ok
             // 
-            this.btk_ok.Location = new System.Drawing.Point(451, 8);
-            this.btk_ok.Name = "btk_ok";
-            this.btk_ok.Size = new System.Drawing.Size(75, 23);
-            this.btk_ok.TabIndex = 0;
-            this.btk_ok.Text = "OK";
-            this.btk_ok.UseVisualStyleBackColor = true;
-            this.btk_ok.Click += new System.EventHandler(this.btk_ok_Click);
+            this.btn_ok.Location = new System.Drawing.Point(451, 8);
+            this.btn_ok.Name = "btn_ok";
+            this.btn_ok.Size = new System.Drawing.Size(75, 23);
+            this.btn_ok.TabIndex = 0;
+            this.btn_ok.Text = "OK";
+            this.btn_ok.UseVisualStyleBackColor = true;
+            this.btn_ok.Click += new System.EventHandler(this.btk_ok_Click);
             // 
             // btn_cancel
             // 
@@ -74,7 +74,7 @@ namespace SpectrumOffline
             // 
             // InputBox
             // 
-            this.AcceptButton = this.btk_ok;
+            this.AcceptButton = this.btn_ok;
             this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 13F);
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
             this.CancelButton = this.btn_cancel;
@@ -82,7 +82,7 @@ namespace SpectrumOffline
             this.Controls.Add(this.txt_comment);
             this.Controls.Add(this.lbl_add_comment);
             this.Controls.Add(this.btn_cancel);
-            this.Controls.Add(this.btk_ok);
+            this.Controls.Add(this.btn_ok);
             this.Icon = ((System.Drawing.Icon)(resources.GetObject("$this.Icon")));
             this.Name = "InputBox";
             this.Activated += new System.EventHandler(this.InputBox_Activated);
@@ -93,7 +93,7 @@ namespace SpectrumOffline
 
         #endregion
 
-        private System.Windows.Forms.Button btk_ok;
+        private System.Windows.Forms.Button btn_ok;
         private System.Windows.Forms.Button btn_cancel;
         private System.Windows.Forms.Label lbl_add_comment;
         private System.Windows.Forms.TextBox txt_comment;
