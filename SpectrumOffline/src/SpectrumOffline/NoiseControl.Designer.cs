@@ -33,7 +33,7 @@ namespace SpectrumOffline
             this.NoiseControlInstructions = new System.Windows.Forms.Label();
             this.RwLabel = new System.Windows.Forms.Label();
             this.RwCLabel = new System.Windows.Forms.Label();
-            this.label3 = new System.Windows.Forms.Label();
+            this.RwCtrLabel = new System.Windows.Forms.Label();
             this.Rw = new System.Windows.Forms.TextBox();
             this.RwC = new System.Windows.Forms.TextBox();
             this.RwCtr = new System.Windows.Forms.TextBox();
@@ -79,14 +79,14 @@ namespace SpectrumOffline
             this.RwCLabel.TabIndex = 2;
             this.RwCLabel.Text = "Rw + C";
             // 
-            // label3
+            // RwCtrLabel
             // 
-            this.label3.AutoSize = true;
-            this.label3.Location = new System.Drawing.Point(498, 62);
-            this.label3.Name = "label3";
-            this.label3.Size = new System.Drawing.Size(48, 13);
-            this.label3.TabIndex = 3;
-            this.label3.Text = "Rw + Ctr";
+            this.RwCtrLabel.AutoSize = true;
+            this.RwCtrLabel.Location = new System.Drawing.Point(498, 62);
+            this.RwCtrLabel.Name = "RwCtrLabel";
+            this.RwCtrLabel.Size = new System.Drawing.Size(48, 13);
+            this.RwCtrLabel.TabIndex = 3;
+            this.RwCtrLabel.Text = "Rw + Ctr";
             // 
             // Rw
             // 
@@ -255,7 +255,7 @@ namespace SpectrumOffline
             this.Controls.Add(this.RwCtr);
             this.Controls.Add(this.RwC);
             this.Controls.Add(this.Rw);
-            this.Controls.Add(this.label3);
+            this.Controls.Add(this.RwCtrLabel);
             this.Controls.Add(this.RwCLabel);
             this.Controls.Add(this.RwLabel);
             this.Controls.Add(this.NoiseControlInstructions);
@@ -273,7 +273,7 @@ namespace SpectrumOffline
         private System.Windows.Forms.Label NoiseControlInstructions;
         private System.Windows.Forms.Label RwLabel;
         private System.Windows.Forms.Label RwCLabel;
-        private System.Windows.Forms.Label label3;
+        private System.Windows.Forms.Label RwCtrLabel;
         private System.Windows.Forms.TextBox Rw;
         private System.Windows.Forms.TextBox RwC;
         private System.Windows.Forms.TextBox RwCtr;
