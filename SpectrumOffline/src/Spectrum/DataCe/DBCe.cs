@@ -18,16 +18,15 @@ namespace Spectrum.DataCe
             return ExecuteCommand(command, "");
         }
        /// <summary>
-       /// Method use to select all the information matching the command in the gicen command parameter
+       /// Method use to select all the information matching the command in the given command parameter
        /// </summary>
         public static DataSet ExecuteCommand(SqlCeCommand command, string connection_string)
         {
             DataSet ds = new DataSet();
-            string connectionString = connection_string;
             // An empty string selects the settings connection string; any connection already on
             // the command is replaced.
             if (connection_string != "")
-                command.Connection = new SqlCeConnection(connectionString);
+                command.Connection = new SqlCeConnection(connection_string);
             else
                 command.Connection = new SqlCeConnection(SpectrumOffline.Properties.Settings.Default.ce_connection_string);
 
@@ -56,13 +55,12 @@ namespace Spectrum.DataCe
             return ExecuteScalar(command, "");
         }
         /// <summary>
-        /// Execure a select command with a scalar return
+        /// Execute a select command with a scalar return
         /// </summary>
         public static object ExecuteScalar(SqlCeCommand command, string connection_string)
         {
-            string connectionString = connection_string;
             if (connection_string != "")
-                command.Connection = new SqlCeConnection(connectionString);
+                command.Connection = new SqlCeConnection(connection_string);
             else
                 command.Connection = new SqlCeConnection(SpectrumOffline.Properties.Settings.Default.ce_connection_string);
 
