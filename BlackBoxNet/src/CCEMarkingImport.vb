@@ -436,8 +436,6 @@ err_handler:
             pt = m_spectral_data("pt" & product_thickness_id)
         End If
 
-        Dim cmd As SqlCeCommand
-
         Dim ds As DataSet
         Dim r_side_1 As DataSet
         Dim r_side_2 As DataSet
@@ -479,8 +477,6 @@ err_handler:
         ds = Nothing
         r_side_1 = Nothing
         r_side_2 = Nothing
-
-        cmd = Nothing
     End Function
 
     ''' <summary>
@@ -496,7 +492,6 @@ err_handler:
 
 
         Dim c As New CSpectralDataCoating
-        Dim cmd As New SqlCeCommand
         Dim row_number As Integer
 
         Dim ds As DataSet
@@ -529,8 +524,6 @@ err_handler:
         End If
         ds.Dispose()
         ds = Nothing
-
-        cmd = Nothing
     End Function
 
     ''' <summary>
@@ -548,7 +541,6 @@ err_handler:
         End If
 
         Dim pt As New CSpectralDataProductThickness
-        Dim cmd As SqlCeCommand
         Dim ds As DataSet = BlackBox.Net.DBProxy.pr_product_type_from_product_thickness(product_thickness_id, con)
 
         ' Rows(0) is read without a row count check; an empty result raises and is reported
@@ -596,7 +588,6 @@ err_handler:
 
         ds.Dispose()
         ds = Nothing
-        cmd = Nothing
         Exit Function
 
 err_handler:
@@ -619,7 +610,6 @@ err_handler:
         End If
 
         Dim interlayer As New CSpectralDataInterlayer
-        Dim cmd As New SqlCeCommand
         Dim row_number As Integer
 
         Dim ds As DataSet
@@ -646,8 +636,6 @@ err_handler:
         End If
         ds.Dispose()
         ds = Nothing
-
-        cmd = Nothing
         Exit Function
 
 err_handler:
@@ -668,7 +656,6 @@ err_handler:
         End If
 
         Dim gas As CGas
-        Dim cmd As New SqlCeCommand
 
         Dim ds As DataSet
 
@@ -695,7 +682,6 @@ err_handler:
         End If
         ds.Dispose()
         ds = Nothing
-        cmd = Nothing
         Exit Function
 
 err_handler:
@@ -712,7 +698,6 @@ err_handler:
         On Error GoTo err_handler
 
         Dim n As New CNonOptical
-        Dim np As New SqlCeCommand
 
         Dim ds As DataSet
         Dim dt As DataTable

@@ -58,7 +58,6 @@ Imports System.Data.SqlServerCe
     Private m_TEHT As Single
     Private m_CRI As Single   'Ra
     Private m_Ri(MAX_GLAZINGS * 2) As Single
-    Private error_message As String
 
     Public Sub New()
 
