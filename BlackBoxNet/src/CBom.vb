@@ -134,7 +134,7 @@ Friend Class CBom
 			
 			' Every error below, including array overflow and errors raised by child signatures,
 			' lands here. Only the top-level call records it instead of raising.
-			On Error GoTo NotLaminate
+			On Error GoTo err_handler
 			
 			signature = ""
 			If TopLevel Then m_error_message = ""
@@ -210,7 +210,7 @@ Friend Class CBom
 			
 			
             Exit Property
-NotLaminate:
+err_handler:
 			' The text built so far is still returned here, so callers should check error_message.
 			If TopLevel Then '  Return error if top level
 				m_error_message = Err.Description
