@@ -15,7 +15,7 @@ namespace SpectrumOffline
             InitializeComponent();
         }
 
-        private void btk_ok_Click(object sender, EventArgs e)
+        private void btn_ok_Click(object sender, EventArgs e)
         {
             _ret_val = txt_comment.Text;
             _ok = true;
